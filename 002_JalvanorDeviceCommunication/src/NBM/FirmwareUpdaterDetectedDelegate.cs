@@ -1,0 +1,4 @@
+namespace Jalvanor.DeviceCommunication.NBM
+{
+    public delegate void FirmwareUpdaterDetectedDelegate( CCommunicationManager sender, FirmwareUpdaterDetectedEventArgs e );
+}

@@ -1,0 +1,6 @@
+using System;
+
+namespace Jalvanor.DeviceCommunication.NBM
+{
+    public delegate void PortErrorDelegate( CCommunicationManager sender, EventArgs e );
+}

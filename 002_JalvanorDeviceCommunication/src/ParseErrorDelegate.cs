@@ -1,0 +1,3 @@
+namespace Jalvanor.DeviceCommunication {
+	public delegate void ParseErrorDelegate();
+}

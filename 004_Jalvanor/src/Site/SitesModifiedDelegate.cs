@@ -1,0 +1,6 @@
+namespace Jalvanor.Site
+{
+    using System;
+
+    public delegate void SitesModifiedDelegate(EventArgs e);
+}

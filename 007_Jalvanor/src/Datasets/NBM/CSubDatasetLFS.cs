@@ -1,0 +1,46 @@
+using System;
+using Jalvanor.Constants.NBM;
+using System.IO;
+
+namespace Jalvanor.Datasets.NBM
+{
+  public class CSubDatasetLFS : CSubDataset
+  {
+    private float       m_rSpectrum;
+
+    public CSubDatasetLFS()
+      : base()
+    {
+    }
+
+    public CSubDatasetLFS(BinaryReader SourceStream, int Version)
+      : this()
+    {
+      m_nVersion = Version;
+      DeserializeFromStream(SourceStream);
+    }
+    
+
+  
+    
+    public float Spectrum
+    {
+      get { return m_rSpectrum; }
+      set { SetSingle(ref m_rSpectrum, value); }
+    }
+
+    
+    protected override void SerializeSpecialPart(BinaryWriter bw)
+    {
+      bw.Write(m_rSpectrum);
+    }
+
+    protected override void DeserializeSpecialPart(BinaryReader br)
+    {
+      m_rSpectrum = br.ReadSingle();
+    }
+
+
+
+  }  // class CSubDatasetLFS
+}  // namespace Jalvanor.Datasets.NBM
