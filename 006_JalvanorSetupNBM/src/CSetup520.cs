@@ -2,7 +2,6 @@ using System;
 using System.Xml;
 using System.Reflection;
 using Jalvanor.Constants.NBM;
-using Jalvanor.Supports.Resource.NBM;
 
 
 namespace Jalvanor.Setup.NBM {

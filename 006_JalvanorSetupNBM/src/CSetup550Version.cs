@@ -1,7 +1,6 @@
 using System;
 
 using Jalvanor.Constants.NBM;
-using Jalvanor.Supports.Resource.NBM;
 using Jalvanor.VersionDeviceFWSupport.NBM;
 
 namespace Jalvanor.Setup.NBM
@@ -130,7 +129,12 @@ namespace Jalvanor.Setup.NBM
             eREAD_WRITE_EHP_DATA_ANDNAME,
             eREAD_WRITE_EHP_50F_DATA_ANDNAME,
             eREAD_WRITE_BLOCKCOMMAND_EHP_50F_DATA_ANDNAME,
-            eREAD_WRITE_BLOCKCOMMAND_HP_DATA_ANDNAME
+            eREAD_WRITE_BLOCKCOMMAND_HP_DATA_ANDNAME,
+            NOT_AVAILABLE = eREAD_WRITE_DATA,
+            IN_SETUP_TRMS = eREAD_WRITE_EHP_DATA_ANDNAME,
+            IN_SETUP_EHP = eREAD_WRITE_EHP_50F_DATA_ANDNAME,
+            IN_SETUP_BLOCK_TRMS = eREAD_WRITE_BLOCKCOMMAND_EHP_50F_DATA_ANDNAME,
+            IN_SETUP_BLOCK_EHP = eREAD_WRITE_BLOCKCOMMAND_HP_DATA_ANDNAME
         };
 	}
 

@@ -1,7 +1,6 @@
 using System;
 
 using Jalvanor.Constants.NBM;
-using Jalvanor.DeviceConstants;
 
 
 namespace Jalvanor.DeviceCommunication.NBM

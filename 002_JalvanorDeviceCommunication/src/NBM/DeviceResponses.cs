@@ -2,7 +2,6 @@ using System;
 using System.Globalization;
 using Jalvanor.Constants;
 using Jalvanor.Constants.NBM;
-using Jalvanor.Constants.NBM.CommandEmuReturn;
 
 namespace Jalvanor.DeviceCommunication.NBM
 {

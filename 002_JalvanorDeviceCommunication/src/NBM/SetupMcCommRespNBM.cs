@@ -1,6 +1,5 @@
 using System;
 
-using Jalvanor.SharedNBM;
 using Jalvanor.DeviceCommunication;
 using Jalvanor.Setup.NBM;
 

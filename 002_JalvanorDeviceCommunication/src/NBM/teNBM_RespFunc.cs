@@ -14,8 +14,6 @@ using System.Globalization;
 using System.Diagnostics;
 
 using Jalvanor.Constants.NBM;
-using Jalvanor.DataFormat;
-using Jalvanor.SetupHandling;
 
 namespace Jalvanor.DeviceCommunication.NBM
 {
@@ -898,7 +896,9 @@ namespace Jalvanor.DeviceCommunication.NBM
             /// <summary>
             /// The device response was not recognized
             /// </summary>
-            UNKNOWN
+            UNKNOWN,
+            OPTION_ON = UNLOCKED,
+            NOT_DEFINED = UNKNOWN
         }
 
         #endregion

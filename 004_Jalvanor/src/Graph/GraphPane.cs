@@ -15,18 +15,6 @@ using System.Drawing.Drawing2D;
 
 namespace Jalvanor.Graph
 {
-    /// <summary>
-    /// Raised through MarkerMoving whenever the crosshair is moved by mouse, arrow keys or the
-    /// application. A handler can replace the point and set Handled to decide where the crosshair
-    /// lands.
-    /// </summary>
-    public delegate void MarkerMovingDelegate(object sender, MarkerMovingEventArgs e);
-    /// <summary>
-    /// Raised through UserZoomed with the value limits of a rubber-band rectangle. The pane does
-    /// not change its own axis limits, so the handler has to set XMin, XMax, YMin and YMax and
-    /// redraw.
-    /// </summary>
-    public delegate void UserZoomedDelegate(object sender, UserZoomedEventArgs e);
 
 
     /// <summary>

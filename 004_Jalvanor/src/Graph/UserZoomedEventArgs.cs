@@ -2,6 +2,11 @@ using System;
 
 namespace Jalvanor.Graph
 {
+    /// <summary>
+    /// Raised through UserZoomed with the value limits of a rubber-band rectangle. The pane does
+    /// not change its own axis limits, so the handler has to set XMin, XMax, YMin and YMax and
+    /// redraw.
+    /// </summary>
     public delegate void UserZoomedDelegate(GraphPane sender, UserZoomedEventArgs e);
 
     public class UserZoomedEventArgs : EventArgs

@@ -9,10 +9,6 @@ using Jalvanor.Datasets;
 
 namespace Jalvanor.Datasets.NBM
 {
-    public delegate void TextCommentChangedDelegate(CDataset sender);
-    public delegate void AddressChangedDelegate(CDataset sender);
-    public delegate void ImageChangedDelegate(CDataset sender, ImageChangedEventArgs e);
-    public delegate void SubDatasetAddedDelegate(CDataset sender, SubDatasetAddedEventArgs e);
 
     public class CDataset 
     {
