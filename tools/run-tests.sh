@@ -3,4 +3,6 @@
 set -euo pipefail
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
+# the meter stand-in's pty needs the shim that lets Mono's SerialPort open it
+export LD_PRELOAD="$(bash stubs/nbm-device/start-device.sh --shim)"
 xvfb-run -a dotnet test NBM-TS.sln
