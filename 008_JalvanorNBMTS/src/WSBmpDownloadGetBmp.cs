@@ -85,7 +85,7 @@ namespace Jalvanor.NBM_TS
 		{
 			CSetRemoteCmd cmd = new CSetRemoteCmd();
 
-			cmd.RemoteState = teNBM.teNBM_OFF;
+			cmd.RemoteState = teNBM.OFF;
 			cmd.ResponseHandler = HandleSetRemoteOFF;
 
 			CSharedObjects.CommManager.EnqueueCmd(m_nCmdGroupID, cmd);
@@ -94,7 +94,7 @@ namespace Jalvanor.NBM_TS
 		{
 			CSetRemoteCmd cmd = new CSetRemoteCmd();
 
-			cmd.RemoteState = teNBM.teNBM_ON; 
+			cmd.RemoteState = teNBM.ON_FREEZE; 
 			cmd.ResponseHandler = HandleSetRemoteON;
 
 			CSharedObjects.CommManager.EnqueueCmd(m_nCmdGroupID, cmd);

@@ -23,13 +23,13 @@ namespace Jalvanor.DeviceCommunication.NBM
     }
     public class CSetRemoteCmd : CCommand
     {
-        private teNBM m_eRemoteState = teNBM.REMOTE_OFF;
+        private teNBM m_eRemoteState = teNBM.OFF;
 
         public teNBM RemoteState
         {
             set
             {
-                if (value == teNBM.REMOTE_ON || value == teNBM.REMOTE_OFF)
+                if (value == teNBM.ON_FREEZE || value == teNBM.OFF)
                 {
                     m_eRemoteState = value;
                 }

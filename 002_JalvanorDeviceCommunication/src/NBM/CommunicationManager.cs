@@ -567,7 +567,7 @@ namespace Jalvanor.DeviceCommunication.NBM
                 return;
             }
 
-            if (BootResponse.Bootloader == NBMConstants.teNBM.ON)
+            if (BootResponse.Bootloader == NBMConstants.teNBM.yes)
             {
                 Trace.WriteLine("BL detected");
                 Trace.Flush();
