@@ -13,7 +13,7 @@ namespace Jalvanor.Setup.NBM {
 
         public CSetup520 () {
             // Set the SU assignment that is valid for this setup class
-            this.SetupAssignment = teNBM.eSEMIAUTOUNIT2;
+            this.SetupAssignment = teNBM.ON;
             // Array with all supported properties for the base class
             m_astrProperties = new string[] { "AveragingTime", "Unit", "AlarmFunction", "AlarmThresholdNormal", "AlarmThresholdShaped", "AutoLightOff", "AutoPowerOff", "AutoZeroInterval", "SpatialAvgMode" };
         }

@@ -84,7 +84,7 @@ namespace Jalvanor.Setup.NBM
                     XMLAttribute.Value = Setup.SetupAssignment.ToString();
                     XMLElement.Attributes.Append(XMLAttribute);
 
-                    if (Setup.SetupAssignment == Jalvanor.Constants.NBM.teNBM.eSETUP)
+                    if (Setup.SetupAssignment == Jalvanor.Constants.NBM.teNBM.ON)
                         Setup.SaveToXML(XMLDocComplete, XMLElement, pos);
 
                     XMLDocComplete.DocumentElement.AppendChild(XMLElement);
@@ -163,14 +163,14 @@ namespace Jalvanor.Setup.NBM
                         else
                             Setup = (CSetup)new CSetup520();
 
-                        if (eSU_Assign == Jalvanor.Constants.NBM.teNBM.eSETUP)
+                        if (eSU_Assign == Jalvanor.Constants.NBM.teNBM.ON)
                         {
-                            Setup.SetupAssignment = Jalvanor.Constants.NBM.teNBM.eSETUP;
+                            Setup.SetupAssignment = Jalvanor.Constants.NBM.teNBM.ON;
                             Setup.LoadFromXML(XMLSetupNode, Version);
                         }
                         else
                         {
-                            Setup.SetupAssignment = Jalvanor.Constants.NBM.teNBM.eEMPTY;
+                            Setup.SetupAssignment = Jalvanor.Constants.NBM.teNBM.OFF;
                         }
                         SetupList.Add(Setup);
                     }

@@ -491,7 +491,7 @@ namespace Jalvanor.NBM_TS
 				strNBMFileName = CSetupSet.InsertProductNameInPath(FileName, "510_");
 			}
 
-			CSetupSet.SaveSetups(strNBMFileName, new CSetup[]{m_CurrentSetup520}, fSetupNBM510, m_DisplayedSetupsFWVersion);
+			CSetupSet.SaveSetups(strNBMFileName, new CSetup520[]{m_CurrentSetup520}, fSetupNBM510, m_DisplayedSetupsFWVersion);
 		}
 
 

@@ -1,0 +1,69 @@
+using System;
+using System.IO;
+using Xunit;
+using Jalvanor.Standard.NBM;
+
+namespace Jalvanor.Tests
+{
+	public class StandardSetTests : IDisposable
+	{
+		private readonly string m_strPath = Path.Combine(Path.GetTempPath(), "stnd-" + Guid.NewGuid().ToString("N") + ".nbs");
+
+		public void Dispose()
+		{
+			File.Delete(m_strPath);
+		}
+
+		private static CStandardSegment Segment(double Frequency, float Value, float Steepness)
+		{
+			CStandardSegment Seg = new CStandardSegment();
+			Seg.Frequency = Frequency;
+			Seg.Value = Value;
+			Seg.Steepness = Steepness;
+			return Seg;
+		}
+
+		/// <summary>As the safety standards view does: edited as CStandardSRM, saved as CStandard, loaded and edited again.</summary>
+		[Fact]
+		public void SafetyStandardsAreSavedAndLoaded()
+		{
+			CStandardSRM Edited = new CStandardSRM();
+			Edited.StandardName = "Safety A";
+			Edited.AddEFieldSegment(Segment(1e6, 87f, 0f));
+			Edited.AddEFieldSegment(Segment(1e5, 61f, -1f));
+			Edited.EStopFrequency = 3e8;
+			Edited.AddHFieldSegment(Segment(2e5, 5f, 0.5f));
+			Edited.HStopFrequency = 1e9;
+			byte[] abMD5 = new byte[16];
+			abMD5[3] = 0x5A;
+
+			CStandardSet.SaveSafetyStandards(m_strPath, new CStandard[] { new CStandard(Edited) }, abMD5);
+			byte[] abMD5Read;
+			CStandard[] Loaded = CStandardSet.LoadSafetyStandards(m_strPath, out abMD5Read);
+			CStandardSRM Reedited = new CStandardSRM(Loaded[0]);
+
+			Assert.Equal(abMD5, abMD5Read);
+			Assert.Single(Loaded);
+			Assert.Equal("Safety A", Reedited.StandardName);
+			Assert.Equal(2, Reedited.EFieldSegmentsCount);
+			Assert.Equal(1e5, Reedited.GetEFieldSegment(0).Frequency);
+			Assert.Equal(61f, Reedited.GetEFieldSegment(0).Value);
+			Assert.Equal(-1f, Reedited.GetEFieldSegment(0).Steepness);
+			Assert.Equal(1e6, Reedited.GetEFieldSegment(1).Frequency);
+			Assert.Equal(87f, Reedited.GetEFieldSegment(1).Value);
+			Assert.Equal(3e8, Reedited.EStopFrequency);
+			Assert.Equal(2e5, Reedited.GetHFieldSegment(0).Frequency);
+			Assert.Equal(0.5f, Reedited.GetHFieldSegment(0).Steepness);
+			Assert.Equal(1e9, Reedited.HStopFrequency);
+		}
+
+		[Fact]
+		public void FileOfAnotherKindIsNoStandardsFile()
+		{
+			File.WriteAllText(m_strPath, "not a standards file");
+			byte[] abMD5;
+
+			Assert.Throws<FileNotValidException>(() => CStandardSet.LoadSafetyStandards(m_strPath, out abMD5));
+		}
+	}
+}
