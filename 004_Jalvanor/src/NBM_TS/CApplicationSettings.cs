@@ -96,8 +96,8 @@ namespace Jalvanor.NBM_TS
     public static int LiveMeasHistoryTimeScale = 120;
     public static int LiveMeasAvgTime = 360;
     public static teNBM LiveMeasMeasView = teNBM.LIVEMEASVIEW_BB;
-    public static teNBM LiveMeasResultType = teNBM.DATATAG_POWERDENSITY;
-    public static teNBM LiveMeasFrequencyCorrection = teNBM.DEVICEINFO_OPTION_ISOTROPIC;
+    public static teNBM LiveMeasResultType = teNBM.MEAS_TIME_AVG;
+    public static teNBM LiveMeasFrequencyCorrection = teNBM.OFF;
     public static long LiveMeasFrequency = 300000000;
     public static int LiveMeasAutoZeroInterval = 900;
     public static teNBM LiveMeasUnit = teNBM.UNIT_V_PER_M;

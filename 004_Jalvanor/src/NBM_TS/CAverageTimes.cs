@@ -1,5 +1,3 @@
-using JalvanorCommunicationNBM;
-using JalvanorCommunicationNBM.NBM3;
 using Jalvanor.Datasets.NBM;
 
 

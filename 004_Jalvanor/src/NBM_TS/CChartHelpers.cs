@@ -398,14 +398,14 @@ namespace Jalvanor.NBM_TS
 			float YMin = (float)CSharedObjects.UnitConversionEHP(dsh.TempYMin, eEHPUnit, dsh.TempUnit);
 			float YMax = (float)CSharedObjects.UnitConversionEHP(dsh.TempYMax, eEHPUnit, dsh.TempUnit);
 			
-			if ((dsh.DatasetType == teNBM.TYPE_DATASET_HIGH_RESOLUTION_LOW_FREQUENCY_TIME) ||
-			    (dsh.DatasetType == teNBM.TYPE_DATASET_HIGH_RESOLUTION_PLUS_DUAL_CHANNEL_LOW_FREQUENCY_TIME))
+			if ((dsh.DatasetType == teNBM.LFT) ||
+			    (dsh.DatasetType == teNBM.WPH))
 			{
 				SetGraphXTimeRange(dsh.TempXMin, dsh.TempXMax, gpGraph, out ValPerDivision);
 			}
 
-			if ((dsh.DatasetType == teNBM.TYPE_DATASET_HIGH_RESOLUTION_LOW_FREQUENCY_SPECTRUM) ||
-			    (dsh.DatasetType == teNBM.TYPE_DATASET_HIGH_RESOLUTION_LOW_FREQUENCY_TIME_SPECTRUM))
+			if ((dsh.DatasetType == teNBM.LFS) ||
+			    (dsh.DatasetType == teNBM.LFP))
 			{
 				SetGraphXFreqRange(dsh.TempXMin, dsh.TempXMax, gpGraph, out ValPerDivision);
 			}
@@ -421,7 +421,7 @@ namespace Jalvanor.NBM_TS
 			float YMin = (float)CSharedObjects.UnitConversionHP01(dsh.TempYMin, eHP01Unit, dsh.TempUnit);
 			float YMax = (float)CSharedObjects.UnitConversionHP01(dsh.TempYMax, eHP01Unit, dsh.TempUnit);
 			
-			if (dsh.DatasetType == teNBM.TYPE_DATASET_SIGNAL_QUALITY_TIME)
+			if (dsh.DatasetType == teNBM.DCT)
 			{
 				SetGraphXTimeRange(dsh.TempXMin, dsh.TempXMax, gpGraph, out ValPerDivision);
 			}
@@ -1378,7 +1378,7 @@ namespace Jalvanor.NBM_TS
 			MarkerTimeVal = Marker1Val = Marker2Val = Marker3Val = GPSLatitude = GPSLongitude = GPSAltitude = string.Empty;
 			eGPSFlag = teNBM.GPS_TRUE;
 			
-			if (Dataset.DatasetHeader.DatasetFineType != teNBM.TYPE_DATASET_T2)
+			if (Dataset.DatasetHeader.DatasetFineType != teNBM.HST)
 				return; // Exit sub
 			
 			double fValue = 0;
@@ -1544,7 +1544,7 @@ namespace Jalvanor.NBM_TS
 			MarkerTimeVal = Marker1Val = Marker2Val = Marker3Val = GPSLatitude = GPSLongitude = GPSAltitude = string.Empty;
 			eGPSFlag = teNBM.GPS_TRUE;
 			
-			if (Dataset.DatasetHeader.DatasetFineType != teNBM.TYPE_DATASET_T1)
+			if (Dataset.DatasetHeader.DatasetFineType != teNBM.T1)
 				return; // Exit sub
 			
 			double fValue = 0;
@@ -1700,7 +1700,7 @@ namespace Jalvanor.NBM_TS
 			Marker1 = string.Empty;
 			Marker1Val = string.Empty;
 			
-			if (Dataset.DatasetHeader.DatasetFineType != teNBM.TYPE_DATASET_C1)
+			if (Dataset.DatasetHeader.DatasetFineType != teNBM.C1)
 				return; // Exit sub
 			
 			int nNoSubScans = Dataset.SubDatasets.Count;
@@ -1829,7 +1829,7 @@ namespace Jalvanor.NBM_TS
 		{
 			MarkerTimeVal = Marker1Val = Marker2Val = Marker3Val = string.Empty;
 			
-			if (Dataset.DatasetHeader.DatasetFineType != teNBM.TYPE_DATASET_HIGH_RESOLUTION_LOW_FREQUENCY_TIME)
+			if (Dataset.DatasetHeader.DatasetFineType != teNBM.LFT)
 				return; // Exit sub
 			
 			double fValue = 0;
@@ -1946,7 +1946,7 @@ namespace Jalvanor.NBM_TS
 		{
 			MarkerFreqVal = Marker1Val = Marker2Val = Marker3Val = string.Empty;
 			
-			if (Dataset.DatasetHeader.DatasetFineType != teNBM.TYPE_DATASET_HIGH_RESOLUTION_LOW_FREQUENCY_SPECTRUM)
+			if (Dataset.DatasetHeader.DatasetFineType != teNBM.LFS)
 				return; // Exit sub
 			
 			double fValue = 0;
@@ -2058,7 +2058,7 @@ namespace Jalvanor.NBM_TS
 		{
 			MarkerFreqVal = Marker1Val = Marker2Val = Marker3Val = string.Empty;
 			
-			if (Dataset.DatasetHeader.DatasetFineType != teNBM.TYPE_DATASET_HIGH_RESOLUTION_LOW_FREQUENCY_TIME_SPECTRUM)
+			if (Dataset.DatasetHeader.DatasetFineType != teNBM.LFP)
 				return; // Exit sub
 			
 			double fValue = 0;
@@ -2171,8 +2171,8 @@ namespace Jalvanor.NBM_TS
 			MarkerTimeVal = Marker1Val = Marker2Val = Marker3Val = GPSLatitude = GPSLongitude = GPSAltitude = string.Empty;
 			eGPSFlag = teNBM.GPS_TRUE;
 			
-			if (Dataset.DatasetHeader.DatasetFineType != teNBM.TYPE_DATASET_HIGH_RESOLUTION_PLUS_DUAL_CHANNEL_LOW_FREQUENCY_TIME &&
-			    Dataset.DatasetHeader.DatasetFineType != teNBM.TYPE_DATASET_QUICK_HIGH_RESOLUTION_PLUS_DUAL_CHANNEL_LOW_FREQUENCY)
+			if (Dataset.DatasetHeader.DatasetFineType != teNBM.WPH &&
+			    Dataset.DatasetHeader.DatasetFineType != teNBM.WPH2)
 				return; // Exit sub
 			
 			double fValue = 0;
@@ -2299,8 +2299,8 @@ namespace Jalvanor.NBM_TS
 		{
 			MarkerTimeVal = Marker1Val = Marker2Val = Marker3Val = string.Empty;
 			
-			if ((Dataset.DatasetHeader.DatasetFineType != teNBM.TYPE_DATASET_DC_QUICK_FIELD_FREQUENCY_CHANNEL) &&
-			    (Dataset.DatasetHeader.DatasetFineType != teNBM.TYPE_DATASET_DC_QUICK_AVERAGE_CHANNEL))
+			if ((Dataset.DatasetHeader.DatasetFineType != teNBM.DCT_FIR) &&
+			    (Dataset.DatasetHeader.DatasetFineType != teNBM.DCT_FFT))
 				return; // Exit sub
 			
 			double fValue = 0;

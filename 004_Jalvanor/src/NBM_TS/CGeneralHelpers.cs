@@ -274,7 +274,7 @@ namespace Jalvanor.NBM_TS
                 "-"
                 };
 
-            if (Header.ResultsFormat == teNBM.ERF_FIXED)
+            if (Header.ResultsFormat == teNBM.FormatFixed)
             {
                 astrParamValues[34] = "FIXED";
             }
@@ -299,27 +299,27 @@ namespace Jalvanor.NBM_TS
             }
 
 
-            if (Header.DatasetType == teNBM.DTY_DRN_NOR)
+            if (Header.DatasetType == teNBM.NOR)
             {
                 CDatasetHeaderNOR DatasetHeader = (CDatasetHeaderNOR)Header;
                 astrParamValues[36] = DatasetHeader.ResultType.ToString();
                 astrParamValues[37] = DatasetHeader.AvgTime.ToString() + " sec";
                 astrParamValues[38] = DatasetHeader.AvgProgress.ToString() + " sec";
             }
-            else if (Header.DatasetType == teNBM.DTY_DRN_XYZ)
+            else if (Header.DatasetType == teNBM.XYZ)
             {
                 CDatasetHeaderXYZ DatasetHeader = (CDatasetHeaderXYZ)Header;
                 astrParamValues[36] = DatasetHeader.ResultType.ToString();
                 astrParamValues[37] = DatasetHeader.AvgTime.ToString() + " sec";
                 astrParamValues[38] = DatasetHeader.AvgProgress.ToString() + " sec";
             }
-            else if (Header.DatasetType == teNBM.DTY_DRN_MON)
+            else if (Header.DatasetType == teNBM.MON)
             {
                 CDatasetHeaderMON DatasetHeader = (CDatasetHeaderMON)Header;
                 astrParamValues[37] = DatasetHeader.AvgTime.ToString() + " sec";
                 astrParamValues[38] = DatasetHeader.AvgProgress.ToString() + " sec";
             }
-            else if (Header.DatasetType == teNBM.DTY_DRN_HST)
+            else if (Header.DatasetType == teNBM.HST)
             {
                 CDatasetHeaderHST DatasetHeader = (CDatasetHeaderHST)Header;
                 astrParamValues[36] = DatasetHeader.ResultType.ToString();
@@ -329,12 +329,12 @@ namespace Jalvanor.NBM_TS
 
                 astrParamValues[48] = String.Format(CSharedObjects.NumberFormatInfo, "{0:D} * {1:0.##} sec", new Object[] { DatasetHeader.TimeProgressCurrentSegment, (1.0f / DatasetHeader.SampleRate) });
             }
-            else if (Header.DatasetType == teNBM.DTY_DRN_SPA)
+            else if (Header.DatasetType == teNBM.SPA)
             {
                 CDatasetHeaderSPA DatasetHeader = (CDatasetHeaderSPA)Header;
                 astrParamValues[39] = DatasetHeader.SpatialAvgMode.ToString();
             }
-            else if (Header.DatasetType == teNBM.DTY_DRN_TIM)
+            else if (Header.DatasetType == teNBM.TIM)
             {
                 CDatasetHeaderTIM DatasetHeader = (CDatasetHeaderTIM)Header;
                 astrParamValues[45] = DatasetHeader.TimerInterval.ToString() + " sec";
@@ -342,7 +342,7 @@ namespace Jalvanor.NBM_TS
                 hoursTotal = hoursTotal + DatasetHeader.TimerDuration.Hours;
                 astrParamValues[46] = String.Format("{0:D2}:{1:D2}:{2:D2}", (int)hoursTotal, (int)DatasetHeader.TimerDuration.Minutes, (int)DatasetHeader.TimerDuration.Seconds);
             }
-            else if (Header.DatasetType == teNBM.DTY_DRN_CON)
+            else if (Header.DatasetType == teNBM.CON)
             {
                 CDatasetHeaderCON DatasetHeader = (CDatasetHeaderCON)Header;
                 astrParamValues[40] = DatasetHeader.StoreCondition.ToString();

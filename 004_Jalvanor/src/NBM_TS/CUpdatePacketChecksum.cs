@@ -144,9 +144,14 @@ namespace Jalvanor.NBM_TS
             dsaKeyParams.G = Key_G;
             dsaKeyParams.Y = Key_Y;
 
-            dsaCrypto.ImportParameters(dsaKeyParams);
-            string oid = CryptoConfig.MapNameToOID("SHA1");
-            bool b = dsaCrypto.VerifyHash(hash, oid, Convert.FromBase64String(SignedChecksum));
+            bool b = false;
+            try // a key or signature that can't be used verifies nothing
+            {
+                dsaCrypto.ImportParameters(dsaKeyParams);
+                string oid = CryptoConfig.MapNameToOID("SHA1");
+                b = dsaCrypto.VerifyHash(hash, oid, Convert.FromBase64String(SignedChecksum));
+            }
+            catch (Exception) { }
             dsaCrypto.Clear();
             return b;
         }

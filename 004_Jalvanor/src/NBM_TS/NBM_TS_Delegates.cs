@@ -18,5 +18,4 @@ namespace Jalvanor.NBM_TS
 	public delegate void CommSequenceStartingDelegate( EventArgs e );
 	public delegate void CommSequenceEndedDelegate( EventArgs e );
 	public delegate void MainFormInitialCmdsFinishedDelegate( EventArgs e );
-	public delegate void SelectionCellMouseDownDelegate( int rowIndex );
 }

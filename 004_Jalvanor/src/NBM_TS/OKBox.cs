@@ -33,7 +33,17 @@ namespace Jalvanor.NBM_TS
       ERROR,
       EXCLAMATION,
       INFORMATION,
-      NONE
+      NONE,
+      Error = ERROR,
+      Blocked = ERROR,
+      Warning = EXCLAMATION,
+      WARNING = EXCLAMATION,
+      ExMark = EXCLAMATION,
+      iExclamation = EXCLAMATION,
+      Information = INFORMATION,
+      IcBlue = INFORMATION,
+      SUCCESS = INFORMATION,
+      Confirmation = INFORMATION
     }
 
     #endregion

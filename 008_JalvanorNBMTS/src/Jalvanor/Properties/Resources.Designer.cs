@@ -386,5 +386,61 @@ namespace Jalvanor.Properties {
                 return ((System.Drawing.Bitmap)(obj));
             }
         }
+        
+        internal static System.Drawing.Bitmap Digit_Display_32 {
+            get {
+                object obj = ResourceManager.GetObject("Digit_Display_32", resourceCulture);
+                return ((System.Drawing.Bitmap)(obj));
+            }
+        }
+        
+        internal static System.Drawing.Bitmap JalvanorLogo {
+            get {
+                object obj = ResourceManager.GetObject("JalvanorLogo", resourceCulture);
+                return ((System.Drawing.Bitmap)(obj));
+            }
+        }
+        
+        internal static System.Drawing.Bitmap Pause_32 {
+            get {
+                object obj = ResourceManager.GetObject("Pause_32", resourceCulture);
+                return ((System.Drawing.Bitmap)(obj));
+            }
+        }
+        
+        internal static System.Drawing.Bitmap Reset_32 {
+            get {
+                object obj = ResourceManager.GetObject("Reset_32", resourceCulture);
+                return ((System.Drawing.Bitmap)(obj));
+            }
+        }
+        
+        internal static System.Drawing.Bitmap Start_32 {
+            get {
+                object obj = ResourceManager.GetObject("Start_32", resourceCulture);
+                return ((System.Drawing.Bitmap)(obj));
+            }
+        }
+        
+        internal static System.Drawing.Bitmap Zero_Waage_32 {
+            get {
+                object obj = ResourceManager.GetObject("Zero_Waage_32", resourceCulture);
+                return ((System.Drawing.Bitmap)(obj));
+            }
+        }
+        
+        internal static System.Drawing.Icon connect_32 {
+            get {
+                object obj = ResourceManager.GetObject("connect_32", resourceCulture);
+                return ((System.Drawing.Icon)(obj));
+            }
+        }
+        
+        internal static System.Drawing.Icon disconn_32 {
+            get {
+                object obj = ResourceManager.GetObject("disconn_32", resourceCulture);
+                return ((System.Drawing.Icon)(obj));
+            }
+        }
     }
 }
