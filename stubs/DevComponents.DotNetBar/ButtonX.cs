@@ -29,6 +29,12 @@ namespace DevComponents.DotNetBar
 
         public event EventHandler PopupOpen;
 
+        /// <summary>Raises Click whatever the button's state (the project clicks buttons it has just disabled).</summary>
+        public new void PerformClick()
+        {
+            OnClick(EventArgs.Empty);
+        }
+
         protected override void OnClick(EventArgs e)
         {
             base.OnClick(e);

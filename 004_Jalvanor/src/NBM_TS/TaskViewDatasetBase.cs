@@ -42,10 +42,8 @@ namespace Jalvanor.NBM_TS
 			// the view's content lies below the header, so the message line only takes the top
 			this.panelWhiteBG.Dock = DockStyle.None;
 			this.panelWhiteBG.Bounds = new Rectangle(0, 0, this.Width, 23);
-			this.panelWhiteBG.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right;
 
-			this.panelDSHeader.Bounds = new Rectangle(0, 0, this.Width, 140);
-			this.panelDSHeader.Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right;
+			this.panelDSHeader.Bounds = new Rectangle(0, 23, this.Width, 117);
 			this.panelDSHeader.Visible = false;
 			this.panelDSHeader.Controls.AddRange(new Control[] { labelDSHeaderLocation, labelDSHeaderFreq, labelDSHeaderProbe, labelDSHeaderDevice, labelDSHeaderDate });
 
@@ -59,12 +57,20 @@ namespace Jalvanor.NBM_TS
 			this.ResumeLayout(false);
 		}
 
+		// message line and header span the width (anchoring doesn't follow while they are hidden)
+		protected override void OnLayout(LayoutEventArgs e)
+		{
+			this.panelWhiteBG.Width = this.ClientSize.Width;
+			this.panelDSHeader.Width = this.ClientSize.Width;
+			base.OnLayout(e);
+		}
+
 		private static Label NewHeaderLabel()
 		{
 			Label label = new Label();
 			label.Dock = DockStyle.Left;
 			label.Width = 170;
-			label.Padding = new Padding(20, 10, 0, 0);
+			label.Padding = new Padding(20, 0, 0, 0);
 			return label;
 		}
 

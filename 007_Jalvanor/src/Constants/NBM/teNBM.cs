@@ -476,8 +476,6 @@ namespace Jalvanor.Constants.NBM
 		Tesla,
 		ThisIsFactor,
 		TimeMeas,
-		Type550,
-		Type552,
 		UNDEFINED,
 		UNIT_AmDIVm,
 		UNIT_BASE,
