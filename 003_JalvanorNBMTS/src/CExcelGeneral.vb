@@ -78,7 +78,7 @@ Friend Class CExcelGeneral : Inherits CExcelBase
             .Cells(CurrRow + 10, 2).NumberFormat = Jalvanor.NBM_TS.CExcel.strDateFormat
             .Cells(CurrRow + 13, 2).NumberFormat = Jalvanor.NBM_TS.CExcel.strDateFormat
 
-            If Dataset.DatasetHeader.DatasetType = Jalvanor.Constants.NBM.teNBM.Surv_CON Then
+            If Dataset.DatasetHeader.DatasetType = Jalvanor.Constants.NBM.teNBM.CON Then
                 Dim oDatasetHdrCON As Jalvanor.Datasets.NBM.CDatasetHeaderCON = _
                 CType(Dataset.DatasetHeader, Jalvanor.Datasets.NBM.CDatasetHeaderCON)
                 ' The cast is reached only for Surv_CON headers.

@@ -47,47 +47,47 @@ Friend Class CExcelValues
         ' A fine type with no matching Case writes nothing, but the formatting state below is
         ' still restored.
         Select Case Dataset.DatasetHeader.DatasetFineType
-            Case teNBM.DataStoreN1
+            Case teNBM.N1
                 OpenDatasetN1(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreXYZ
+            Case teNBM.XYZ
                 OpenDatasetXYZ(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreMON
+            Case teNBM.MON
                 OpenDatasetMON(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreHST
+            Case teNBM.HST
                 OpenDatasetHST(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreS1
+            Case teNBM.S1
                 OpenDatasetS1(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreT1
+            Case teNBM.T1
                 OpenDatasetT1(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreC1
+            Case teNBM.C1
                 OpenDatasetC1(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreLF3
+            Case teNBM.LF3
                 OpenDatasetLF3(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreLFM
+            Case teNBM.LFM
                 OpenDatasetLFM(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreLFS
+            Case teNBM.LFS
                 OpenDatasetLFS(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreLFST
+            Case teNBM.LFP
                 OpenDatasetLFST(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreLFT
+            Case teNBM.LFT
                 OpenDatasetLFT(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreWPV
+            Case teNBM.WPV
                 OpenDatasetWPV(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreWPH
+            Case teNBM.WPH
                 ' Plain WPH and WPH-with-GPS share one writer. Only the sub-dataset GPS flag
                 ' differs.
                 OpenDatasetWPH(Dataset, objSheet, CurrRow, False)
-            Case teNBM.DataStoreWPHWithGPS
+            Case teNBM.WPH2
                 OpenDatasetWPH(Dataset, objSheet, CurrRow, True)
-            Case teNBM.DataStoreDC3
+            Case teNBM.DC3_FIR
                 OpenDatasetDC3(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreDC3WithGPS
+            Case teNBM.DC3_FFT
                 ' The GPS variants of DC3 and DCT use the same writer as the plain type. The
                 ' header's own HasGPS decides the GPS columns.
                 OpenDatasetDC3(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreDCT
+            Case teNBM.DCT_FIR
                 OpenDatasetDCT(Dataset, objSheet, CurrRow)
-            Case teNBM.DataStoreDCTWithGPS
+            Case teNBM.DCT_FFT
                 OpenDatasetDCT(Dataset, objSheet, CurrRow)
         End Select
         'reset the delegate functions

@@ -62,7 +62,7 @@ namespace Jalvanor.NBM_TS
         private void CalcCorrectionFact(Jalvanor.Constants.NBM.teNBM eFreqCorr, double rdFreq, ref Jalvanor.DeviceCommunication.NBM.CProbeDataResp.CProbePart CProbePart, ref double rdKorrFact)
         {
             int nFreqCount = CProbePart.CalibrationFreqs.Length;
-            if (eFreqCorr == Jalvanor.Constants.NBM.teNBM.FREQ_CORR_ON)
+            if (eFreqCorr == Jalvanor.Constants.NBM.teNBM.ON)
             {
                 if (rdFreq <= CProbePart.CalibrationFreqs[0])
                 {
@@ -255,7 +255,7 @@ namespace Jalvanor.NBM_TS
             }
             if (this.m_sZeroingVal.fZeroInterval_History)
             {
-                this.m_History_Value.eZeroFlag = Jalvanor.Constants.NBM.teNBM.MEAS_FLOW_ZERO_VAL;
+                this.m_History_Value.eZeroFlag = Jalvanor.Constants.NBM.teNBM.Dataset_field_strength_zero;
             }
             else
             {
@@ -620,7 +620,7 @@ namespace Jalvanor.NBM_TS
             }
             if (this.m_sZeroingVal.fZeroInterval_TCS)
             {
-                this.m_TCS_Value.eZeroFlag = Jalvanor.Constants.NBM.teNBM.MEAS_FLOW_ZERO_VAL;
+                this.m_TCS_Value.eZeroFlag = Jalvanor.Constants.NBM.teNBM.Dataset_field_strength_zero;
             }
             else
             {

@@ -7,7 +7,6 @@
 namespace Jalvanor.NBM_TS
 {
     using Jalvanor.Datasets.NBM;
-    using Jalvanor.GUIShared;
     using System.Collections.Generic;
     using System.ComponentModel;
     using System.Drawing;

@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using Jalvanor.Constants.NBM;
 using Jalvanor.DeviceCommunication;
 using Jalvanor.DeviceCommunication.NBM;
-using Jalvanor.Styles.NBM;
 using Jalvanor.VersionDeviceFWSupport.NBM;
 using Jalvanor.Datasets.NBM;
 using Jalvanor.Properties;
@@ -50,7 +49,7 @@ namespace Jalvanor.NBM_TS
 		private TaskViewContainerMeas.teButtonSaveState m_eHistoryButtonSaveState;
 		private bool m_fAddNotFinishSubDataSetToHistoryAct;
 		
-		private Constants.NBM.teNBM m_eResultDisplay = Constants.NBM.teNBM.RESULTTYP_AVG;
+		private Constants.NBM.teNBM m_eResultDisplay = Constants.NBM.teNBM.DSP_ONLY_AVG_AVG;
 
 
 		//----- Delegates -----
@@ -1183,7 +1182,7 @@ namespace Jalvanor.NBM_TS
 		private void TempHandle1Cmd_MeasStartCIB (ref CMeasFlow.sFLOW_VALUE_CIB sFlowVal, ref bool bFirstMeas)
 		{
 			bFirstMeas = false;
-			if (sFlowVal.eZeroFlag == Constants.NBM.teNBM.ZEROING)
+			if (sFlowVal.eZeroFlag == Constants.NBM.teNBM.MEAS_FLOW_ZERO_VAL)
 			{
 				SetStatusLineMessage (teStatusLineMessage.ZEROING);
 			}
@@ -1281,7 +1280,7 @@ namespace Jalvanor.NBM_TS
 			m_CDatasetGeneral.DatasetHeader.ProbeUpperFreqLimitA = CProbeDataResponse.ProbePartA.Fmax;
 			m_CDatasetGeneral.DatasetHeader.ProbeLowerFreqLimitB = CProbeDataResponse.ProbePartB.Fmin;
 			m_CDatasetGeneral.DatasetHeader.ProbeUpperFreqLimitB = CProbeDataResponse.ProbePartB.Fmax;
-			m_CDatasetGeneral.DatasetHeader.ShapedProbe = CProbeDataResponse.ShapedProbe;
+			m_CDatasetGeneral.DatasetHeader.ShapedProbe = CProbeDataResponse.IsShapedProbe ? Constants.NBM.teNBM.YES : Constants.NBM.teNBM.NO;
 			m_CDatasetGeneral.DatasetHeader.StandardID = CProbeDataResponse.StandardID;
 			m_CDatasetGeneral.DatasetHeader.StandardName = CProbeDataResponse.StandardName;
 
@@ -1612,7 +1611,7 @@ namespace Jalvanor.NBM_TS
 			{ // Benutzt für Änderungen der Zeitparameter und Wiederaufnahme nach Hold
 				CDatasetHeaderTimer.StoringDateTime = m_MeasParas.DateTime;
 			}
-			CDatasetHeaderTimer.DatasetFineType = Constants.NBM.teNBM.TCS;// Zeitstimmungsmessung
+			CDatasetHeaderTimer.DatasetFineType = Constants.NBM.teNBM.T1;// Zeitstimmungsmessung
 			CDatasetHeaderTimer.GPSFlag = Constants.NBM.teNBM.GPS_PARAM_INVALID;// Unbekannt bei der Anlage des DataSet
 			CDatasetHeaderTimer.GPSLatitude = 0;
 			CDatasetHeaderTimer.GPSLongitude = 0;

@@ -4,9 +4,7 @@ using System.Windows.Forms;
 using System.Drawing.Printing;
 
 using Jalvanor.Constants.NBM;
-using Jalvanor.NBM_GUI;
 using Jalvanor.Datasets.NBM;
-using Jalvanor.NBM;
 
 namespace Jalvanor.NBM_TS
 {

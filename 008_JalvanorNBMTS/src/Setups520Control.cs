@@ -321,7 +321,7 @@ namespace Jalvanor.NBM_TS
 			comboboxAutoZero.Clear();
 			comboboxSpatialMode.Clear();
 
-			Jalvanor.CValueDisplayPair[] astruAvgTimePairs = CAverageTimes.GetValueDisplayPairs();
+			Jalvanor.NBM_TS.CValueDisplayPair[] astruAvgTimePairs = CAverageTimes.GetValueDisplayPairs();
 			comboboxAvgTime.DataSource = astruAvgTimePairs;
 
 			// Setups from firmware at or above the HP01 support version also get µT in the unit

@@ -12,7 +12,6 @@ using Jalvanor.DeviceCommunication.NBM;
 using Jalvanor.DatasetArchive;
 using Jalvanor.DatasetArchive.NBM;
 using Jalvanor.Site;
-using Jalvanor.Site.NBM;
 
 namespace Jalvanor.NBM_TS
 {

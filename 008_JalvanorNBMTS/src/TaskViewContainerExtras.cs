@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using DevComponents.DotNetBar;
+using Jalvanor.DeviceCommunication;
 using Jalvanor.DeviceCommunication.NBM;
 using Jalvanor.Constants;
 using System.Drawing;
@@ -196,11 +197,11 @@ namespace Jalvanor.NBM_TS
             Constants.NBM.teNBM DevType;
             if (CSharedObjects.ConnectedDeviceIs550)
             {
-                DevType = Constants.NBM.teNBM.Type550;
+                DevType = Constants.NBM.teNBM.JALVANOR550;
             }
             else
             {
-                DevType = Constants.NBM.teNBM.Type552;
+                DevType = Constants.NBM.teNBM.JALVANOR520;
             }
             StartFirmwareUpdater(true, CSharedObjects.ConnectedDeviceFWUpdaterVersion, DevType);
         }

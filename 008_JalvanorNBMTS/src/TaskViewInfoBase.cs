@@ -12,7 +12,6 @@ using System.Windows.Forms;
 using DevComponents.DotNetBar;
 
 using Jalvanor.Datasets.NBM;
-using Jalvanor.Journal.NBM;
 using Jalvanor.Site;
 
 

@@ -7,8 +7,6 @@ using Jalvanor.Constants.NBM;
 using Jalvanor.DeviceCommunication;
 using Jalvanor.DeviceCommunication.NBM;
 
-using Jalvanor.NBM_GUI.SharedNBM;
-using Jalvanor.NBM_Shared.SharedNBM;
 
 using DevComponents.DotNetBar;
 
@@ -240,7 +238,7 @@ namespace Jalvanor.NBM_TS
             fNoProbeConnected = (CSharedObjects.ConnectedProbeProductName == "---");
 
             fDualChannelProbe = (m_ProbeDataResp.SuccessfullyParsed && 
-                    (m_ProbeDataResp.ConnectionType == teNBM.teDualChannelProbe));
+                    (m_ProbeDataResp.ConnectionType == teNBM.CONN_NBASE32));
             
             // Show/Hide lables for channel B's frequency limits
             lblName = labelNames[m_nIdxFreqLimitsB];
@@ -267,7 +265,7 @@ namespace Jalvanor.NBM_TS
                 labelValues[j++].Text = CSharedObjects.ConnectedProbeCalDueDate.ToString(
                     CApplicationSettings.DateFormat, CSharedObjects.DateTimeFormatInfo);
                 labelValues[j++].Text = CDictionary.GetDictionaryEntry(
-                    CSharedObjects.ConnectedProbeFieldType.ToString());
+                    CSharedObjects.GetEHPResultTyp(CSharedObjects.ConnectedProbeFieldType).ToString());
                 labelValues[j++].Text = CSharedObjects.FreqToVariableTriadString(
                     CSharedObjects.ConnectedProbeLowerFreqLimitA);
                 labelValues[j++].Text = CSharedObjects.FreqToVariableTriadString(
@@ -389,7 +387,7 @@ namespace Jalvanor.NBM_TS
 
             bool fForDualChannelProbe = (
                 (m_ProbeDataResp.ConnectionType == teNBM.teSingleChannelExtendedMeasProbe) ||
-                (m_ProbeDataResp.ConnectionType == teNBM.teDualChannelProbe));
+                (m_ProbeDataResp.ConnectionType == teNBM.CONN_NBASE32));
 
             // Hide the CorrFacors button in any case
             buttonProbeInfoCorrFactors.Visible = false;

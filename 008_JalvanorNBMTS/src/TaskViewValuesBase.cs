@@ -136,7 +136,7 @@ namespace Jalvanor.NBM_TS
                                                  (dsh.DatasetType == Jalvanor.Constants.NBM.teNBM.SPA && m_DatasetToDisplay.SubDatasets.Count > 1) ||
                                                  dsh.DatasetType == Jalvanor.Constants.NBM.teNBM.TIM ||
                                                  dsh.DatasetType == Jalvanor.Constants.NBM.teNBM.CON ||
-                                                 dsh.DatasetType == Jalvanor.Constants.NBM.teNBM.lft ||
+                                                 dsh.DatasetType == Jalvanor.Constants.NBM.teNBM.LFT ||
                                                  dsh.DatasetType == Jalvanor.Constants.NBM.teNBM.PMA ||
                                                 (dsh.DatasetType == Jalvanor.Constants.NBM.teNBM.WPH && dsh.DatasetFineType == Jalvanor.Constants.NBM.teNBM.wph_wph2)));
             }  
@@ -307,27 +307,27 @@ namespace Jalvanor.NBM_TS
             // fill DataGridViews
             switch (m_DatasetToDisplay.DatasetHeader.DatasetFineType)
             {
-                case Jalvanor.Constants.NBM.teNBM.n1_b: DisplayDatasetN1(); break;
-                case Jalvanor.Constants.NBM.teNBM.xyz:  DisplayDatasetXYZ(); break;
-                case Jalvanor.Constants.NBM.teNBM.mon:  DisplayDatasetMON(); break;
-                case Jalvanor.Constants.NBM.teNBM.hst:  DisplayDatasetHST(); break;
-                case Jalvanor.Constants.NBM.teNBM.s1:   DisplayDatasetS1(); break;
-                case Jalvanor.Constants.NBM.teNBM.t1:   DisplayDatasetT1(); break;
-                case Jalvanor.Constants.NBM.teNBM.c1:   DisplayDatasetC1(); break;
-                case Jalvanor.Constants.NBM.teNBM.lfm:  DisplayDatasetLFM(); break;
-                case Jalvanor.Constants.NBM.teNBM.lf3:  DisplayDatasetLF3(); break;
-                case Jalvanor.Constants.NBM.teNBM.lfs:  DisplayDatasetLFS(); break;
-                case Jalvanor.Constants.NBM.teNBM.lfst: DisplayDatasetLFST(); break;
-                case Jalvanor.Constants.NBM.teNBM.lft:  DisplayDatasetLFT(); break;
-                case Jalvanor.Constants.NBM.teNBM.wpv:  DisplayDatasetWPV(); break;
-                case Jalvanor.Constants.NBM.teNBM.wph_wph2: DisplayDatasetWPH_WPH2(true); break;
-                case Jalvanor.Constants.NBM.teNBM.wph_wph:  DisplayDatasetWPH_WPH2(false); break;
-                case Jalvanor.Constants.NBM.teNBM.dc3:     // DC-3 file
-                case Jalvanor.Constants.NBM.teNBM.dc3_fft: // DC-3 file (FFT)
+                case Jalvanor.Constants.NBM.teNBM.N1: DisplayDatasetN1(); break;
+                case Jalvanor.Constants.NBM.teNBM.XYZ:  DisplayDatasetXYZ(); break;
+                case Jalvanor.Constants.NBM.teNBM.MON:  DisplayDatasetMON(); break;
+                case Jalvanor.Constants.NBM.teNBM.HST:  DisplayDatasetHST(); break;
+                case Jalvanor.Constants.NBM.teNBM.S1:   DisplayDatasetS1(); break;
+                case Jalvanor.Constants.NBM.teNBM.T1:   DisplayDatasetT1(); break;
+                case Jalvanor.Constants.NBM.teNBM.C1:   DisplayDatasetC1(); break;
+                case Jalvanor.Constants.NBM.teNBM.LFM:  DisplayDatasetLFM(); break;
+                case Jalvanor.Constants.NBM.teNBM.LF3:  DisplayDatasetLF3(); break;
+                case Jalvanor.Constants.NBM.teNBM.LFS:  DisplayDatasetLFS(); break;
+                case Jalvanor.Constants.NBM.teNBM.LFST: DisplayDatasetLFST(); break;
+                case Jalvanor.Constants.NBM.teNBM.LFT:  DisplayDatasetLFT(); break;
+                case Jalvanor.Constants.NBM.teNBM.WPV:  DisplayDatasetWPV(); break;
+                case Jalvanor.Constants.NBM.teNBM.WPH: DisplayDatasetWPH_WPH2(true); break;
+                case Jalvanor.Constants.NBM.teNBM.WPH2:  DisplayDatasetWPH_WPH2(false); break;
+                case Jalvanor.Constants.NBM.teNBM.DC3:     // DC-3 file
+                case Jalvanor.Constants.NBM.teNBM.DC3_SHAPED: // DC-3 file (FFT)
                     DisplayDatasetDC3();
                     break;
-                case Jalvanor.Constants.NBM.teNBM.dct:      // JALVANOR.WPT
-                case Jalvanor.Constants.NBM.teNBM.dct_raw:  // JALVANOR.WPT
+                case Jalvanor.Constants.NBM.teNBM.DCTD:      // JALVANOR.WPT
+                case Jalvanor.Constants.NBM.teNBM.DCT_SHAPED:  // JALVANOR.WPT
                     DisplayDatasetDCT();
                     break;
                 case Jalvanor.Constants.NBM.teNBM.pmaMeas:

@@ -2,8 +2,6 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 
-using Jalvanor.GenericControls;
-using Jalvanor.GUI_Shared;
 using Jalvanor.Datasets.NBM;
 
 

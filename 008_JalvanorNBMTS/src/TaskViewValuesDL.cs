@@ -3,8 +3,6 @@ using System.Drawing;
 using System.Windows.Forms;
 
 using Jalvanor.DeviceCommunication.NBM;
-using Jalvanor.GenericControls;
-using Jalvanor.GUI_Shared;
 using Jalvanor.Datasets.NBM;
 
 

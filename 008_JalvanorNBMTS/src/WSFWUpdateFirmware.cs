@@ -16,7 +16,6 @@ using System.Windows.Forms;
 using Jalvanor.Constants;
 using Jalvanor.Constants.NBM;
 using Jalvanor.DeviceCommunication.NBM;
-using Jalvanor.Framework.Shared;
 
 namespace Jalvanor.NBM_TS
 {

@@ -19,7 +19,6 @@ using System.Diagnostics;
 
 using ICSharpCode.SharpZipLib.Zip;
 
-using Jalvanor.Framework.Shared;
 using Jalvanor.Constants;
 using Jalvanor.Constants.NBM;
 

@@ -1,11 +1,8 @@
 namespace Jalvanor.NBM_TS
 {
-    using Jalvanor.TextidManagerNET;
     using System.Collections.Generic;
     using System.Windows.Forms;
 
-    using JalvanorGUILB;
-    using JalvanorSharedLB;
 
     public class WSZipExportComplSel : WizardStateBase
     {

@@ -2,7 +2,6 @@ namespace Jalvanor.NBM_TS
 {
     using Jalvanor.Datasets.NBM;
     using Jalvanor.DatasetArchive.NBM;
-    using Jalvanor.TextidManagerNET;
     using ICSharpCode.SharpZipLib.Core;
     using ICSharpCode.SharpZipLib.Zip;
     using System;
@@ -11,8 +10,6 @@ namespace Jalvanor.NBM_TS
     using System.IO;
     using System.Windows.Forms;
 
-    using JalvanorGUILB;
-    using JalvanorSharedLB;
     using DevComponents.DotNetBar.Controls;
     
     public class WSZipExportProgress : WizardStateBase

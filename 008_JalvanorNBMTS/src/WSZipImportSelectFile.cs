@@ -11,7 +11,6 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.Windows.Forms;
 using Jalvanor.DatasetArchive.NBM;
-using JalvanorSetupHandlingNBM;
 
 namespace Jalvanor.NBM_TS {
     /// <summary>

@@ -54,14 +54,14 @@ Friend Class CWordChart
         '-----------------------------------------------------
         '   Nur für die folgenden Datensatztypen wird eine Grafik erstellt
         '-----------------------------------------------------
-        If Not ((Dataset.DatasetHeader.DatasetType <> teNBM.secScopeMeasFixed) And
-            (Dataset.DatasetHeader.DatasetType <> teNBM.secScopeMeasFrequencyList) And
-            (Dataset.DatasetHeader.DatasetType <> teNBM.secScopeAutodiagnostics) And
-            (Dataset.DatasetHeader.DatasetType <> teNBM.secMultiChannelDatasetAcquisitionList) And
-            (Dataset.DatasetHeader.DatasetType <> teNBM.secMultiChannelDatasetAutodiagnostic) And
-            (Dataset.DatasetHeader.DatasetType <> teNBM.secTmaLocalOscillator) And
-            (Dataset.DatasetHeader.DatasetType <> teNBM.secTmaFrontend) And
-            (Dataset.DatasetHeader.DatasetType <> teNBM.secMaxMeasurement)) Then
+        If Not ((Dataset.DatasetHeader.DatasetType <> teNBM.HST) And
+            (Dataset.DatasetHeader.DatasetType <> teNBM.TIM) And
+            (Dataset.DatasetHeader.DatasetType <> teNBM.CON) And
+            (Dataset.DatasetHeader.DatasetType <> teNBM.LFT) And
+            (Dataset.DatasetHeader.DatasetType <> teNBM.LFS) And
+            (Dataset.DatasetHeader.DatasetType <> teNBM.LFP) And
+            (Dataset.DatasetHeader.DatasetType <> teNBM.WPH) And
+            (Dataset.DatasetHeader.DatasetType <> teNBM.DCT)) Then
 
             '-----------------------------------------------------
             '   Grafik als Bitmap exportieren

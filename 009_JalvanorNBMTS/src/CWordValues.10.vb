@@ -96,7 +96,7 @@ Partial Class CWordValues
         objDoc.Paragraphs(IStartPara).Range.Font.Bold = True
         If CType(DatasetHeaderDCT, CDatasetHeader).TempZoomed Then
             objRange = objDoc.Paragraphs(IStartPara).Range
-            objRange.Font.Color = vbRed
+            objRange.Font.Color = CWord.wdColorRed
             objRange.InsertAfter(CDictionary.GetDictionaryEntry("labelDSZoomed"))
             objRange.InsertParagraphAfter()
             objRange = Nothing

@@ -21,8 +21,8 @@ Partial Friend Class CWordValues
     ''' and always for the two LF types; everything else is portrait.
     ''' </summary>
     Private Function IsLandscape(ByRef Dataset As Jalvanor.Datasets.NBM.CDataset) As Boolean
-        If CApplicationSettings.GPSDataSubDatasetsVisible AndAlso (((((Dataset.DatasetHeader.DatasetType = Jalvanor.Constants.NBM.teNBM.HF_Huellenprotokoll) Or (Dataset.DatasetHeader.DatasetType = Jalvanor.Constants.NBM.teNBM.HF59B_HF59B)) Or (Dataset.DatasetHeader.DatasetType = Jalvanor.Constants.NBM.teNBM.Filter)) AndAlso Dataset.DatasetHeader.HasGPS)) Then Return True
-        If ((Dataset.DatasetHeader.DatasetType = Jalvanor.Constants.NBM.teNBM.LF3B) Or (Dataset.DatasetHeader.DatasetType = Jalvanor.Constants.NBM.teNBM.LF_Messgeraet)) Then Return True
+        If CApplicationSettings.GPSDataSubDatasetsVisible AndAlso (((((Dataset.DatasetHeader.DatasetType = Jalvanor.Constants.NBM.teNBM.HST) Or (Dataset.DatasetHeader.DatasetType = Jalvanor.Constants.NBM.teNBM.TIM)) Or (Dataset.DatasetHeader.DatasetType = Jalvanor.Constants.NBM.teNBM.SPA)) AndAlso Dataset.DatasetHeader.HasGPS)) Then Return True
+        If ((Dataset.DatasetHeader.DatasetType = Jalvanor.Constants.NBM.teNBM.LF3) Or (Dataset.DatasetHeader.DatasetType = Jalvanor.Constants.NBM.teNBM.LFM)) Then Return True
         Return False
     End Function
 
@@ -43,43 +43,43 @@ Partial Friend Class CWordValues
             Case Jalvanor.Constants.NBM.teNBM.Measureing_Antenna
             Case Jalvanor.Constants.NBM.teNBM.PowerMeter
             Case Jalvanor.Constants.NBM.teNBM.EHP
-            Case Jalvanor.Constants.NBM.teNBM.X_1
+            Case Jalvanor.Constants.NBM.teNBM.N1
                 ValuesN1(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.E400_FullMeasurement
+            Case Jalvanor.Constants.NBM.teNBM.XYZ
                 ValuesXYZ(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.E400_StreetSampling
+            Case Jalvanor.Constants.NBM.teNBM.MON
                 ValuesMON(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.HF_Huellenprotokoll
+            Case Jalvanor.Constants.NBM.teNBM.HST
                 ValuesHST(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.Spectran_V4
+            Case Jalvanor.Constants.NBM.teNBM.S1
                 ValuesS1(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.NFAnalyzer
+            Case Jalvanor.Constants.NBM.teNBM.T1
                 ValuesT1(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.CableTester
+            Case Jalvanor.Constants.NBM.teNBM.C1
                 ValuesC1(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.LF3B
+            Case Jalvanor.Constants.NBM.teNBM.LF3
                 ValuesLF3(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.LF_Messgeraet
+            Case Jalvanor.Constants.NBM.teNBM.LFM
                 ValuesLFM(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.LF_Station
+            Case Jalvanor.Constants.NBM.teNBM.LFS
                 ValuesLFS(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.LF_Stationsdokumentation
+            Case Jalvanor.Constants.NBM.teNBM.LFP
                 ValuesLFST(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.LF_Messstelle
+            Case Jalvanor.Constants.NBM.teNBM.LFT
                 ValuesLFT(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.E400_WorkplaceHF
+            Case Jalvanor.Constants.NBM.teNBM.WPH
                 ValuesWPH_WPH2(Dataset, objApp, objDoc, False)
-            Case Jalvanor.Constants.NBM.teNBM.E400_WorkplaceHF2
+            Case Jalvanor.Constants.NBM.teNBM.WPH2
                 ValuesWPH_WPH2(Dataset, objApp, objDoc, True)
-            Case Jalvanor.Constants.NBM.teNBM.E400_WorkplaceVLF
+            Case Jalvanor.Constants.NBM.teNBM.WPV
                 ValuesWPV(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.EHP50_HPD
+            Case Jalvanor.Constants.NBM.teNBM.DC3_FIR
                 ValuesDC3(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.EHP50_Std
+            Case Jalvanor.Constants.NBM.teNBM.DC3_FFT
                 ValuesDC3(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.EHP200
+            Case Jalvanor.Constants.NBM.teNBM.DCT_FIR
                 ValuesDCT(Dataset, objApp, objDoc)
-            Case Jalvanor.Constants.NBM.teNBM.EHP50
+            Case Jalvanor.Constants.NBM.teNBM.DCT_FFT
                 ValuesDCT(Dataset, objApp, objDoc)
         End Select
     End Sub

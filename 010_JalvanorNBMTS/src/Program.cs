@@ -3,7 +3,6 @@ using System.Diagnostics;
 using System.Windows.Forms;
 using System.IO;
 
-using JalvanorApplicationNBM;
 
 namespace Jalvanor.NBM_TS
 {

@@ -894,7 +894,7 @@ namespace Jalvanor.DeviceCommunication.NBM
 
         public override teCmdRespGroup CmdRespGroup
         {
-            get { return teCmdRespGroup.WITHOUT_RESP; }
+            get { return teCmdRespGroup.CYCLIC_RESP; }
         }
 
         public override CResponse GetNewResponse()

@@ -13,14 +13,14 @@ namespace Jalvanor.NBM_TS
 		{
 			DateTime retDT;
 
-			if (Dataset.DatasetHeader.DatasetType == teNBM.ConditionalMeas &&
+			if (Dataset.DatasetHeader.DatasetType == teNBM.CON &&
 				Dataset.SubDatasets.Count > 0)
 			{
 				var dsCon = (CDatasetHeaderCON)Dataset.DatasetHeader;
 				var DayTime = 0;
-				if (Dataset.DatasetHeader.DatasetFineType == teNBM.ConditionalC1)
+				if (Dataset.DatasetHeader.DatasetFineType == teNBM.C1)
 					DayTime = ((CSubDatasetC1)Dataset.SubDatasets[0]).StoringTime;
-				else if (Dataset.DatasetHeader.DatasetFineType == teNBM.ConditionalC2)
+				else if (Dataset.DatasetHeader.DatasetFineType == teNBM.C2)
 					DayTime = ((CSubDatasetC2)Dataset.SubDatasets[0]).StoringTime;
 
 				retDT = Dataset.DatasetHeader.StoringDateTime.AddMilliseconds(
@@ -78,7 +78,7 @@ namespace Jalvanor.NBM_TS
 
 			switch (dsh.DatasetType)
 			{
-				case teNBM.LevelFastScanMeas:
+				case teNBM.LFS:
 					switch (((CDatasetHeaderLFS)dsh).ResultType)
 					{
 						case teNBM.ZeroSpanMeanOfMeanRMS:
@@ -96,7 +96,7 @@ namespace Jalvanor.NBM_TS
 					}
 					break;
 
-				case teNBM.LevelFastScanTruncMeas:
+				case teNBM.LFP:
 					switch (((CDatasetHeaderLFST)dsh).ResultType)
 					{
 						case teNBM.ZeroSpanMeanOfMeanRMS:
@@ -114,17 +114,17 @@ namespace Jalvanor.NBM_TS
 					}
 					break;
 
-				case teNBM.WorstProtocolMeas:
-					dsh.TempGraphResultsDisplay = teNBM.GRD_MaxPeakRMS;
+				case teNBM.WPH:
+					dsh.TempGraphResultsDisplay = teNBM.DSP_ONLY_AVG_MAX;
 					break;
 
-				case teNBM.LevelFastScanTime:
-				case teNBM.DetailedConsoleTimeLogResults:
-					dsh.TempGraphResultsDisplay = teNBM.GRD_Arithmetic;
+				case teNBM.LFT:
+				case teNBM.DCT:
+					dsh.TempGraphResultsDisplay = teNBM.DSP_LFT_TOTAL_FIELD_STRENGTH;
 					break;
 
 				default:
-					dsh.TempGraphResultsDisplay = teNBM.GRD_MaxPeak;
+					dsh.TempGraphResultsDisplay = teNBM.DSP_AVG_MIN_AND_MAX;
 					break;
 			}
 
@@ -132,21 +132,21 @@ namespace Jalvanor.NBM_TS
 			dsh.TempLimitVisible = false;
 			dsh.TempLimitY = 61.3996f;
 
-			if (dsh.DatasetType == teNBM.TimeMeas)
+			if (dsh.DatasetType == teNBM.TIM)
 			{
 				var dshTIM = (CDatasetHeaderTIM)dsh;
 				dshTIM.TempValidPostAvgTimes = CValuesChartHelpers.CalcValidPostAvgTimes(dshTIM.TimerInterval);
 				dshTIM.TempPostAvgTime = dshTIM.TempValidPostAvgTimes[0];
 
 			}
-			else if (dsh.DatasetType == teNBM.HistoryMeas)
+			else if (dsh.DatasetType == teNBM.HST)
 			{
 				var dshHST = (CDatasetHeaderHST)dsh;
 				dshHST.TempValidPostAvgTimes = CValuesChartHelpers.CalcValidPostAvgTimes(dshHST.Interval);
 				dshHST.TempPostAvgTime = dshHST.TempValidPostAvgTimes[0];
 
 			}
-			else if (dsh.DatasetType == teNBM.LevelFastScanTime)
+			else if (dsh.DatasetType == teNBM.LFT)
 			{
 				var dshLFT = (CDatasetHeaderLFT)dsh;
 				dshLFT.TempValidPostAvgTimes = CValuesChartHelpers.CalcValidPostAvgTimes(dshLFT.TimerInterval);
@@ -154,7 +154,7 @@ namespace Jalvanor.NBM_TS
 				dshLFT.TempPostAvgMeanTime = dshLFT.TempValidPostAvgTimes[0];
 
 			}
-			else if (dsh.DatasetType == teNBM.DetailedConsoleTimeLogResults)
+			else if (dsh.DatasetType == teNBM.DCT)
 			{
 				var dshDCT = (CDatasetHeaderDCT)dsh;
 				dshDCT.TempValidPostAvgTimes = CValuesChartHelpers.CalcValidPostAvgTimes(dshDCT.TimerInterval);
@@ -182,9 +182,9 @@ namespace Jalvanor.NBM_TS
 				}
 			}
 
-			if (dsh.DatasetType == teNBM.LevelFastScanMeas ||
-				dsh.DatasetType == teNBM.LevelFastScanTruncMeas ||
-				dsh.DatasetType == teNBM.LevelFastScanTime)
+			if (dsh.DatasetType == teNBM.LFS ||
+				dsh.DatasetType == teNBM.LFP ||
+				dsh.DatasetType == teNBM.LFT)
 			{
 				switch (dsh.FieldTyp)
 				{
@@ -219,7 +219,7 @@ namespace Jalvanor.NBM_TS
 						break;
 				}
 			}
-			else if (dsh.DatasetType == teNBM.WorstProtocolMeas)
+			else if (dsh.DatasetType == teNBM.WPH)
 			{
 				switch (dsh.FieldTyp)
 				{
@@ -249,7 +249,7 @@ namespace Jalvanor.NBM_TS
 						break;
 				}
 			}
-			else if (dsh.DatasetType == teNBM.DetailedConsoleTimeLogResults)
+			else if (dsh.DatasetType == teNBM.DCT)
 			{
 				switch (dsh.FieldTyp)
 				{
@@ -284,7 +284,7 @@ namespace Jalvanor.NBM_TS
 				}
 			}
 
-			if (dsh.DatasetType == teNBM.LevelFastScanTruncMeas)
+			if (dsh.DatasetType == teNBM.LFP)
 			{
 				dsh.TempYMin = 0.001f;
 				dsh.TempYMax = 2000.0f;
@@ -301,21 +301,21 @@ namespace Jalvanor.NBM_TS
 			var dsh = Dataset.DatasetHeader;
 			dsh.TempZoomed = false;
 
-			if (dsh.DatasetType != teNBM.TimeMeas &&
-				dsh.DatasetType != teNBM.HistoryMeas &&
-				dsh.DatasetType != teNBM.ConditionalMeas &&
-				dsh.DatasetType != teNBM.LevelFastScanMeas &&
-				dsh.DatasetType != teNBM.LevelFastScanTruncMeas &&
-				dsh.DatasetType != teNBM.LevelFastScanTime &&
-				dsh.DatasetType != teNBM.WorstProtocolMeas &&
-				dsh.DatasetType != teNBM.DetailedConsoleTimeLogResults)
+			if (dsh.DatasetType != teNBM.TIM &&
+				dsh.DatasetType != teNBM.HST &&
+				dsh.DatasetType != teNBM.CON &&
+				dsh.DatasetType != teNBM.LFS &&
+				dsh.DatasetType != teNBM.LFP &&
+				dsh.DatasetType != teNBM.LFT &&
+				dsh.DatasetType != teNBM.WPH &&
+				dsh.DatasetType != teNBM.DCT)
 			{
 				return;
 			}
 
 			AssignDatasetZoomY100Percent(dsh);
 
-			if (dsh.DatasetType == teNBM.TimeMeas)
+			if (dsh.DatasetType == teNBM.TIM)
 			{
 				dsh.TempXMin = 0.0f;
 
@@ -332,7 +332,7 @@ namespace Jalvanor.NBM_TS
 					dsh.TempXMax = 60.0f;
 				}
 			}
-			else if (dsh.DatasetType == teNBM.HistoryMeas)
+			else if (dsh.DatasetType == teNBM.HST)
 			{
 				if (LiveMeasMode)
 				{
@@ -349,18 +349,18 @@ namespace Jalvanor.NBM_TS
 				}
 				dsh.TempXMax = 0.0f;
 			}
-			else if (dsh.DatasetType == teNBM.ConditionalMeas)
+			else if (dsh.DatasetType == teNBM.CON)
 			{
 				var dshCON = (CDatasetHeaderCON)dsh;
 				dsh.TempXMin = 0.0f;
 				dsh.TempXMax = GetXConditional100Percent(dshCON);
 			}
-			else if (dsh.DatasetType == teNBM.LevelFastScanMeas ||
-					 dsh.DatasetType == teNBM.LevelFastScanTruncMeas)
+			else if (dsh.DatasetType == teNBM.LFS ||
+					 dsh.DatasetType == teNBM.LFP)
 			{
 				dsh.TempXMin = 0.0f;
 				double dFrequResolutionFreqDomain;
-				if (dsh.DatasetType == teNBM.LevelFastScanMeas)
+				if (dsh.DatasetType == teNBM.LFS)
 				{
 					dFrequResolutionFreqDomain = ((CDatasetHeaderLFS)dsh).FrequResolution;
 				}
@@ -370,7 +370,7 @@ namespace Jalvanor.NBM_TS
 				}
 				dsh.TempXMax = (float)(412.0 * dFrequResolutionFreqDomain);
 			}
-			else if (dsh.DatasetType == teNBM.LevelFastScanTime)
+			else if (dsh.DatasetType == teNBM.LFT)
 			{
 
 				dsh.TempXMin = 0.0f;
@@ -384,7 +384,7 @@ namespace Jalvanor.NBM_TS
 					dsh.TempXMax = 60.0f;
 				}
 			}
-			else if (dsh.DatasetType == teNBM.WorstProtocolMeas)
+			else if (dsh.DatasetType == teNBM.WPH)
 			{
 				if (Dataset.SubDatasets.Count > 0)
 				{
@@ -399,7 +399,7 @@ namespace Jalvanor.NBM_TS
 				dsh.TempXMax = 0.0f;
 
 			}
-			else if (dsh.DatasetType == teNBM.DetailedConsoleTimeLogResults)
+			else if (dsh.DatasetType == teNBM.DCT)
 			{
 				dsh.TempXMin = 0.0f;
 				if (Dataset.SubDatasets.Count > 0)

@@ -56,7 +56,7 @@ namespace Jalvanor.NBM_TS
             if (nRowIndex < RowCount)
             {
                 m_fUserSelection = true;
-                if (CurrentCell.RowIndex != nRowIndex)
+                if (CurrentCell == null || CurrentCell.RowIndex != nRowIndex)
                 {
                     CurrentCell = Rows[nRowIndex].Cells[0];
                 }

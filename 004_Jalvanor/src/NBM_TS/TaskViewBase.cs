@@ -38,6 +38,9 @@ namespace Jalvanor.NBM_TS
 			this.panelWhiteBG.Dock = DockStyle.Fill;
 			this.panelWhiteBG.Controls.Add(this.labelMsgs);
 
+			// the views' designer layouts are made for this size
+			this.Size = new Size(770, 480);
+			this.panelWhiteBG.Size = this.Size;
 			this.BackColor = Color.White;
 			this.Controls.Add(this.panelWhiteBG);
 			this.panelWhiteBG.ResumeLayout(false);

@@ -120,17 +120,20 @@ namespace Jalvanor.NBM_TS
 		/// <summary>makes one tab for each task view and shows the tab control</summary>
 		protected void CreateTabsAndShowTabControl(TaskViewBase[] TaskViews)
 		{
-			this.tabControlTaskViews.SuspendLayout();
+			this.tabControlTaskViews.Visible = true;
 			foreach (TaskViewBase TaskView in TaskViews)
 			{
 				TabItem tab = this.tabControlTaskViews.CreateTab(TaskView.Caption);
 				tab.PredefinedColor = TaskView.TabItemColor;
 				tab.Tag = TaskView;
+				// the page gets its size before the view is docked into it
+				tab.AttachedControl.Bounds = this.tabControlTaskViews.DisplayRectangle;
 				TaskView.Dock = DockStyle.Fill;
 				tab.AttachedControl.Controls.Add(TaskView);
 			}
-			this.tabControlTaskViews.ResumeLayout(true);
-			this.tabControlTaskViews.Visible = true;
+			// the first tab is selected without an event: the container learns of it the same way
+			if (this.tabControlTaskViews.SelectedTab != null)
+				SelectedTabChanged(new TabStripTabChangedEventArgs(null, this.tabControlTaskViews.SelectedTab));
 		}
 
 		/// <summary>is invoked before the active tab will be changed, because another tab is clicked</summary>

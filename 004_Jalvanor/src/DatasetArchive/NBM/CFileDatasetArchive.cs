@@ -315,7 +315,7 @@ namespace Jalvanor.DatasetArchive.NBM
 			}
 			try
 			{
-				Img.Save(strFileName);
+				Img.Save(strFileName.Replace('\\', Path.DirectorySeparatorChar));
 			}
 			catch
 			{
