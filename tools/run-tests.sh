@@ -5,4 +5,5 @@ cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 # the meter stand-in's pty needs the shim that lets Mono's SerialPort open it
 export LD_PRELOAD="$(bash stubs/nbm-device/start-device.sh --shim)"
-xvfb-run -a dotnet test NBM-TS.sln
+# a test that hangs is reported by name and its run ended
+xvfb-run -a dotnet test NBM-TS.sln --blame-hang-timeout 10m

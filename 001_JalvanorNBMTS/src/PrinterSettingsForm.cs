@@ -247,7 +247,16 @@ namespace Jalvanor.NBM_TS {
             // IsValid is false when the name does not belong to an installed printer; in that case
             // no dialog opens and only a trace line is written.
             if (CSharedObjects.PrinterSettings.IsValid) {
-                OpenPrinterDialog(CSharedObjects.PrinterSettings);
+                try {
+                    OpenPrinterDialog(CSharedObjects.PrinterSettings);
+                }
+                catch (NotImplementedException) {
+                    // Mono has no DEVMODE nor driver dialog: its page setup dialog edits the same settings
+                    PageSetupDialog PageSetup = new PageSetupDialog();
+                    PageSetup.PrinterSettings = CSharedObjects.PrinterSettings;
+                    PageSetup.PageSettings = CSharedObjects.PrinterSettings.DefaultPageSettings;
+                    PageSetup.ShowDialog(this);
+                }
             }
             else {
                 Trace.WriteLine("0018");

@@ -94,8 +94,8 @@ namespace Jalvanor.NBM_TS
 			comboboxInterval.DataSource = SecondsPairs(s_anIntervals);
 			comboboxTimeScale.DataSource = SecondsPairs(s_anTimeScales);
 			comboboxDisplay.DataSource = new CValueDisplayPair[] {
-				new CValueDisplayPair(teNBM.LIVEMEASVIEW_BB, CDictionary.GetDictionaryEntry(teNBM.ResultNormal.ToString())),
-				new CValueDisplayPair(teNBM.XYZ, CDictionary.GetDictionaryEntry(teNBM.ResultXYZ.ToString())) };
+				new CValueDisplayPair(teNBM.LIVEMEASVIEW_BB, CDictionary.GetDictionaryEntry(teNBM.NOR.ToString())),
+				new CValueDisplayPair(teNBM.XYZ, CDictionary.GetDictionaryEntry(teNBM.XYZ.ToString())) };
 			comboboxResultType.DataSource = new CValueDisplayPair[] {
 				new CValueDisplayPair(teNBM.MEAS_TIME_RT, CDictionary.GetDictionaryEntry(teNBM.MeasActualRT.ToString())),
 				new CValueDisplayPair(teNBM.MEAS_TIME_AVG, CDictionary.GetDictionaryEntry(teNBM.MeasAverageRT.ToString())),

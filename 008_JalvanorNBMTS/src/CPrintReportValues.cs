@@ -33,9 +33,9 @@ namespace Jalvanor.NBM_TS
 
       if (CApplicationSettings.GPSDataSubDatasetsVisible == true)
       {
-        if ( Dataset.DatasetHeader.DatasetType == teNBM.DST_HST ||
-             Dataset.DatasetHeader.DatasetType == teNBM.DST_T1 ||
-             Dataset.DatasetHeader.DatasetType == teNBM.DST_S1 )
+        if ( Dataset.DatasetHeader.DatasetType == teNBM.HST ||
+             Dataset.DatasetHeader.DatasetType == teNBM.TIM ||
+             Dataset.DatasetHeader.DatasetType == teNBM.SPA )
         {
           if (Dataset.DatasetHeader.HasGPS == true)
           {
@@ -44,9 +44,9 @@ namespace Jalvanor.NBM_TS
         }
       }
 
-      if ( Dataset.DatasetHeader.DatasetType == teNBM.DST_LF3 ||
-           Dataset.DatasetHeader.DatasetType == teNBM.DST_LFM ||
-           Dataset.DatasetHeader.DatasetType == teNBM.DST_DC3 )
+      if ( Dataset.DatasetHeader.DatasetType == teNBM.LF3 ||
+           Dataset.DatasetHeader.DatasetType == teNBM.LFM ||
+           Dataset.DatasetHeader.DatasetType == teNBM.DC3 )
       {
         // Whatever dataset is involved, the related report is printed in landscape,
         // because thereis no GPS data available for these dataset types independently
@@ -112,40 +112,40 @@ namespace Jalvanor.NBM_TS
       {
         // -------------------------- Analyzer dataset
 
-        case teNBM.DST_N1: fNextReportPage = PrintReportDatasetN1(Dataset, e, ref y);      break;
+        case teNBM.N1: fNextReportPage = PrintReportDatasetN1(Dataset, e, ref y);      break;
 
         // -------------------------- Broadband field meter EMF 3/8
 
-        case teNBM.DST_XYZ: fNextReportPage = PrintReportDatasetXYZ(Dataset, e, ref y);      break;
-        case teNBM.DST_MON: fNextReportPage = PrintReportDatasetMON(Dataset, e, ref y);      break;
-        case teNBM.DST_HST: fNextReportPage = PrintReportDatasetHST(Dataset, e, ref y);      break;
-        case teNBM.DST_S1: fNextReportPage = PrintReportDatasetS1(Dataset, e, ref y);        break;
-        case teNBM.DST_T1: fNextReportPage = PrintReportDatasetT1(Dataset, e, ref y);        break;
-        case teNBM.DST_C1: fNextReportPage = PrintReportDatasetC1(Dataset, e, ref y);        break;
+        case teNBM.XYZ: fNextReportPage = PrintReportDatasetXYZ(Dataset, e, ref y);      break;
+        case teNBM.MON: fNextReportPage = PrintReportDatasetMON(Dataset, e, ref y);      break;
+        case teNBM.HST: fNextReportPage = PrintReportDatasetHST(Dataset, e, ref y);      break;
+        case teNBM.S1: fNextReportPage = PrintReportDatasetS1(Dataset, e, ref y);        break;
+        case teNBM.T1: fNextReportPage = PrintReportDatasetT1(Dataset, e, ref y);        break;
+        case teNBM.C1: fNextReportPage = PrintReportDatasetC1(Dataset, e, ref y);        break;
 
         // --------------------------- Broadband field meter EHP 50
         
-        case teNBM.DST_LF3: fNextReportPage = PrintReportDatasetLF3(Dataset, e, ref y);       break;
-        case teNBM.DST_LFM: fNextReportPage = PrintReportDatasetLFM(Dataset, e, ref y);       break;
-        case teNBM.DST_LFS: fNextReportPage = PrintReportDatasetLFS(Dataset, e, ref y);       break;
-        case teNBM.DST_LFST: fNextReportPage = PrintReportDatasetLFST(Dataset, e, ref y);      break;
-        case teNBM.DST_LFT: fNextReportPage = PrintReportDatasetLFT(Dataset, e, ref y);       break;
+        case teNBM.LF3: fNextReportPage = PrintReportDatasetLF3(Dataset, e, ref y);       break;
+        case teNBM.LFM: fNextReportPage = PrintReportDatasetLFM(Dataset, e, ref y);       break;
+        case teNBM.LFS: fNextReportPage = PrintReportDatasetLFS(Dataset, e, ref y);       break;
+        case teNBM.LFP: fNextReportPage = PrintReportDatasetLFST(Dataset, e, ref y);      break;
+        case teNBM.LFT: fNextReportPage = PrintReportDatasetLFT(Dataset, e, ref y);       break;
 
         // -------------------------- Broadband field meter EHP 200A
         
-        case teNBM.DST_WPV: fNextReportPage = PrintReportDatasetWPV(Dataset, e, ref y);       break;
-        case teNBM.DST_WPH:     fNextReportPage = PrintReportDatasetWPH_WPH2(Dataset, e, ref y, false); break;
-        case teNBM.DST_WPH2:    fNextReportPage = PrintReportDatasetWPH_WPH2(Dataset, e, ref y, true);  break;
+        case teNBM.WPV: fNextReportPage = PrintReportDatasetWPV(Dataset, e, ref y);       break;
+        case teNBM.WPH:     fNextReportPage = PrintReportDatasetWPH_WPH2(Dataset, e, ref y, false); break;
+        case teNBM.WPH2:    fNextReportPage = PrintReportDatasetWPH_WPH2(Dataset, e, ref y, true);  break;
 
         // -------------------------- Broadband field meter EHP 200C
         
-        case teNBM.DST_DC3_E: fNextReportPage = PrintReportDatasetDC3(Dataset, e, ref y);       break;
-        case teNBM.DST_DC3_H: fNextReportPage = PrintReportDatasetDC3(Dataset, e, ref y);       break;
+        case teNBM.DC3_FIR: fNextReportPage = PrintReportDatasetDC3(Dataset, e, ref y);       break;
+        case teNBM.DC3_FFT: fNextReportPage = PrintReportDatasetDC3(Dataset, e, ref y);       break;
 
         // -------------------------- Broadband field meter EHP 200D
 
-        case teNBM.DST_DCT_E: fNextReportPage = PrintReportDatasetDCT(Dataset, e, ref y); break;
-        case teNBM.DST_DCT_H: fNextReportPage = PrintReportDatasetDCT(Dataset, e, ref y); break;
+        case teNBM.DCT_FIR: fNextReportPage = PrintReportDatasetDCT(Dataset, e, ref y); break;
+        case teNBM.DCT_FFT: fNextReportPage = PrintReportDatasetDCT(Dataset, e, ref y); break;
       }
 
       IsNewPage = false;

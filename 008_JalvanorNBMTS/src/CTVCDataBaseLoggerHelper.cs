@@ -209,6 +209,8 @@ namespace Jalvanor.NBM_TS
             m_PDReport.PrinterSettings = CSharedObjects.PrinterSettings;
 
             m_PDReport.PrinterSettings.DefaultPageSettings.Landscape = false;
+            CompletePageSettingsOnMono(m_PDReport.PrinterSettings.DefaultPageSettings);
+            m_PDReport.DefaultPageSettings = m_PDReport.PrinterSettings.DefaultPageSettings;   // Mono's pages don't follow the given printer settings
 
             if (m_PDReport.PrinterSettings.DefaultPageSettings.PaperSize.Kind != System.Drawing.Printing.PaperKind.A4 && m_PDReport.PrinterSettings.DefaultPageSettings.PaperSize.Kind != System.Drawing.Printing.PaperKind.Letter)
             {
@@ -282,6 +284,7 @@ namespace Jalvanor.NBM_TS
                 if (PrintPreview)
                 {
                     m_PPDReport.ShowDialog();
+                    m_PDReport.PrintController = new System.Drawing.Printing.StandardPrintController();   // Mono's preview leaves its own controller in the document
                 }
                 else
                 {
@@ -295,6 +298,19 @@ namespace Jalvanor.NBM_TS
 
                 OKBox.ShowDialog(CDictionary.GetDictionaryEntry("PrintReportError"), CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Information);
             }
+        }
+
+        /// <summary>
+        /// Mono names A4 but gives it no paper kind, and leaves PrintableArea empty drawing each page
+        /// from the paper's corner: there the printable area is the whole paper (not rotated, as on Windows)
+        /// </summary>
+        static private void CompletePageSettingsOnMono(System.Drawing.Printing.PageSettings PageSettings)
+        {
+            if (PageSettings.PaperSize.Kind == System.Drawing.Printing.PaperKind.Custom && PageSettings.PaperSize.PaperName == "A4")
+                PageSettings.PaperSize.RawKind = (int)System.Drawing.Printing.PaperKind.A4;
+            if (PageSettings.PrintableArea.IsEmpty)
+                typeof(System.Drawing.Printing.PageSettings).GetField("printableArea", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                    .SetValue(PageSettings, new System.Drawing.RectangleF(0, 0, PageSettings.PaperSize.Width, PageSettings.PaperSize.Height));
         }
 
         /// <summary>
@@ -321,6 +337,8 @@ namespace Jalvanor.NBM_TS
         /// </summary>
         static private void PrintReport_QueryPageSettings(object sender, System.Drawing.Printing.QueryPageSettingsEventArgs e)
         {
+            CompletePageSettingsOnMono(e.PageSettings);
+
             for (int i = 0; i < m_afHasReportItemMoreToPrint.Length; i++)
             {
                 if (m_afHasReportItemMoreToPrint[i] == true)

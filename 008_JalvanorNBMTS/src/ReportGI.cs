@@ -26,13 +26,13 @@ namespace Jalvanor.NBM_TS
 
 		public override bool PrintReportPage(Jalvanor.Datasets.NBM.CDataset Dataset, System.Drawing.Printing.PrintPageEventArgs e, ref float y, ref bool IsNewPage)
 		{
-			if ((Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.Spectrum) &&
-				(Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.ChannelScan) && (Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.FieldStrengthMeter) &&
-				(Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.FieldStrengthMeter_Simple) &&
-				(Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.ChannelScan_Simple) &&
-				(Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.AdvNBM) &&
-				(Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.AdvNBMPlayback) &&
-				(Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.EDT))
+			if ((Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.HST) &&
+				(Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.TIM) && (Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.CON) &&
+				(Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.LFT) &&
+				(Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.LFS) &&
+				(Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.LFP) &&
+				(Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.WPH) &&
+				(Dataset.DatasetHeader.DatasetType != Jalvanor.Constants.NBM.teNBM.DCT))
 			{
 				return false;
 			}
@@ -52,7 +52,7 @@ namespace Jalvanor.NBM_TS
 			Bitmap ChartBmp = CChartToBitmap.ExportDataset(Dataset);
 
 			// Grafik ausdrucken
-			e.Graphics.DrawImage(ChartBmp, e.PageSettings.Margins.Left, y);
+			e.Graphics.DrawImage(ChartBmp, e.PageSettings.Margins.Left, y, ChartBmp.Width * 100f / ChartBmp.HorizontalResolution, ChartBmp.Height * 100f / ChartBmp.VerticalResolution);	// Mono ignores the bitmap's resolution
 
 			y += mmTo1_100inch(120);
 			IsNewPage = false;

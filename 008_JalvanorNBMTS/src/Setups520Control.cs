@@ -329,26 +329,26 @@ namespace Jalvanor.NBM_TS
 			if (m_DisplayedSetupsFWVersion >= VersionFW_Support.Version_DeviceFW_SUPPORT_HP01)
 			{
 				comboboxUnit.DataSource = new CValueDisplayPair[]{
-				   new CValueDisplayPair(teNBM.eV_m, CSharedObjects.GetUnitString(teNBM.eV_m)),
-				   new CValueDisplayPair(teNBM.eA_m, CSharedObjects.GetUnitString(teNBM.eA_m)),
-				   new CValueDisplayPair(teNBM.meW_m2, CSharedObjects.GetUnitString(teNBM.meW_m2)),
-				   new CValueDisplayPair(teNBM.eW_m2, CSharedObjects.GetUnitString(teNBM.eW_m2)),
-				   new CValueDisplayPair(teNBM.euT, CSharedObjects.GetUnitString(teNBM.euT))
+				   new CValueDisplayPair(teNBM.VpM, CSharedObjects.GetUnitString(teNBM.VpM)),
+				   new CValueDisplayPair(teNBM.ApM, CSharedObjects.GetUnitString(teNBM.ApM)),
+				   new CValueDisplayPair(teNBM.mWpCCm, CSharedObjects.GetUnitString(teNBM.mWpCCm)),
+				   new CValueDisplayPair(teNBM.WpCm, CSharedObjects.GetUnitString(teNBM.WpCm)),
+				   new CValueDisplayPair(teNBM.uT, CSharedObjects.GetUnitString(teNBM.uT))
 				};
 			}
 			else
 			{
 				comboboxUnit.DataSource = new CValueDisplayPair[]{
-				   new CValueDisplayPair(teNBM.eV_m, CSharedObjects.GetUnitString(teNBM.eV_m)),
-				   new CValueDisplayPair(teNBM.eA_m, CSharedObjects.GetUnitString(teNBM.eA_m)),
-				   new CValueDisplayPair(teNBM.meW_m2, CSharedObjects.GetUnitString(teNBM.meW_m2)),
-				   new CValueDisplayPair(teNBM.eW_m2, CSharedObjects.GetUnitString(teNBM.eW_m2))
+				   new CValueDisplayPair(teNBM.VpM, CSharedObjects.GetUnitString(teNBM.VpM)),
+				   new CValueDisplayPair(teNBM.ApM, CSharedObjects.GetUnitString(teNBM.ApM)),
+				   new CValueDisplayPair(teNBM.mWpCCm, CSharedObjects.GetUnitString(teNBM.mWpCCm)),
+				   new CValueDisplayPair(teNBM.WpCm, CSharedObjects.GetUnitString(teNBM.WpCm))
 				};
 			}
 
 			comboboxAlarmFunction.DataSource = new CValueDisplayPair[]{
 				new CValueDisplayPair(teNBM.AMOUNT, CDictionary.GetDictionaryEntry(teNBM.AMOUNT.ToString())),
-				new CValueDisplayPair(teNBM.OFF, CDictionary.GetDictionaryEntry(teNBM.OFF.ToString()))
+				new CValueDisplayPair(teNBM.OFF, CDictionary.GetDictionaryEntry(teNBM.ModeOff.ToString()))
 			};
 
 			// The variable is reused here to build the shaped threshold pairs: value n shows entry
@@ -361,21 +361,21 @@ namespace Jalvanor.NBM_TS
 			// Backlight stores -1 for the Off entry and int.MaxValue for the On entry; the other
 			// values are seconds.
 			comboboxAutoLight.DataSource = new CValueDisplayPair[]{
-				new CValueDisplayPair(-1, CDictionary.GetDictionaryEntry(teNBM.OFF.ToString())),
+				new CValueDisplayPair(-1, CDictionary.GetDictionaryEntry(teNBM.ModeOff.ToString())),
 				new CValueDisplayPair(5, "5 s"), new CValueDisplayPair(10, "10 s"), new CValueDisplayPair(30, "30 s"), new CValueDisplayPair(60, "60 s"),
-				new CValueDisplayPair(int.MaxValue, CDictionary.GetDictionaryEntry(teNBM.ON.ToString()))
+				new CValueDisplayPair(int.MaxValue, CDictionary.GetDictionaryEntry(teNBM.ModeOn.ToString()))
 			};
 
 			// -1 is the Off entry; the other values are minutes. The auto-zero list below uses the
 			// same values.
 			comboboxAutoPower.DataSource = new CValueDisplayPair[]{
 				new CValueDisplayPair(6, "6 min"), new CValueDisplayPair(15, "15 min"), new CValueDisplayPair(30, "30 min"), new CValueDisplayPair(60, "60 min"),
-				new CValueDisplayPair(-1, CDictionary.GetDictionaryEntry(teNBM.OFF.ToString()))
+				new CValueDisplayPair(-1, CDictionary.GetDictionaryEntry(teNBM.ModeOff.ToString()))
 			};
 
 			comboboxAutoZero.DataSource = new CValueDisplayPair[]{
 				new CValueDisplayPair(6, "6 min"), new CValueDisplayPair(15, "15 min"), new CValueDisplayPair(30, "30 min"), new CValueDisplayPair(60, "60 min"),
-				new CValueDisplayPair(-1, CDictionary.GetDictionaryEntry(teNBM.OFF.ToString()))
+				new CValueDisplayPair(-1, CDictionary.GetDictionaryEntry(teNBM.ModeOff.ToString()))
 			};
 
 			comboboxSpatialMode.DataSource = new CValueDisplayPair[]{
@@ -396,15 +396,15 @@ namespace Jalvanor.NBM_TS
 			string[] astrN_AlarmThrs;
 
 			// Any unit not matched here falls through to the mW/m² table.
-			if (Unit == teNBM.eV_m)
+			if (Unit == teNBM.VpM)
 				astrN_AlarmThrs = m_astrV_mAlarmThrs;
-			else if (Unit == teNBM.eA_m)
+			else if (Unit == teNBM.ApM)
                 astrN_AlarmThrs = m_astrA_mAlarmThrs;
-			else if (Unit == teNBM.eW_m2)
+			else if (Unit == teNBM.WpCm)
                 astrN_AlarmThrs = m_astrW_m2AlarmThrs;
-			else if (Unit == teNBM.euT)
+			else if (Unit == teNBM.uT)
                 astrN_AlarmThrs = m_astruTAlarmThrs;
-			else  // Unit == teNBM.meW_m2
+			else  // Unit == teNBM.mWpCCm
                 astrN_AlarmThrs = m_astrmW_m2AlarmThrs;
 
 			comboboxAlarmThrN.Clear();

@@ -1125,13 +1125,13 @@ namespace Jalvanor.NBM_TS
 					}
 					else
 					{
-						labelValues[indx].Text = CDictionary.GetDictionaryEntry("USER");
+						labelValues[indx].Text = CDictionary.GetDictionaryEntry(teNBM.ParUser.ToString());
 						buttonSetupName[indx].Visible = false;
 					}
 				}
 				else
 				{
-					labelValues[indx].Text = CDictionary.GetDictionaryEntry("FACTORY");
+					labelValues[indx].Text = CDictionary.GetDictionaryEntry(teNBM.ParFactory.ToString());
 					buttonSetupName[indx].Visible = false;
 				}
 			}

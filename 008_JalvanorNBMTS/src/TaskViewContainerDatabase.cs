@@ -195,7 +195,7 @@ namespace Jalvanor.NBM_TS
 		{
 			ShowDataset(null);
 			m_nCountSelected = 0;
-			m_Index.m_fDeSelectAll = false;
+			m_Index.m_fDeSelectAll = true;
 			m_DataTableIndex.Rows.Clear();
 			CFileDatasetArchive dsa = CSharedObjects.DatasetArchive;
 			if(dsa.IsOpened)

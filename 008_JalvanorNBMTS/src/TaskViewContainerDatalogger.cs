@@ -538,7 +538,7 @@ namespace Jalvanor.NBM_TS
 				rowDatasetInfo["Index"] = m_nReadOutDLInfos;
 				rowDatasetInfo["Sub"] = resp.NoOfSubDatasets;
 				rowDatasetInfo["Mode"] = CDictionary.GetDictionaryEntry(resp.DatasetType.ToString());
-				if(resp.VoiceCommentAvailable == Constants.NBM.teNBM.NBM_YES)
+				if(resp.VoiceCommentAvailable == Constants.NBM.teNBM._ID_YES)
 				{
 					rowDatasetInfo["Info"] = true;
 					m_aeVoiceComments[m_nReadOutDLInfos-1] = teVoiceComment.NOT_READ_OUT;

@@ -1381,7 +1381,7 @@ namespace Jalvanor.NBM_TS
             }
             else
             {
-                ColumnEmptyX.Width = 0;
+                ColumnEmptyX.Width = ColumnEmptyX.MinimumWidth;
             }
         }
         private void TaskViewValuesBase_SizeChanged(object sender, System.EventArgs e)

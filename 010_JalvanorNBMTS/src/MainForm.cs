@@ -119,6 +119,8 @@ namespace Jalvanor.NBM_TS
 				CApplicationSettings.DirectoryStandards = strUserPath;
 			if ( CApplicationSettings.GPSSitesPath == null )
 				CApplicationSettings.GPSSitesPath = strUserPath + @"\SiteData.tab";
+			if ( CApplicationSettings.ExportDecimalSeparator == string.Empty )
+				CApplicationSettings.ExportDecimalSeparator = System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator;
 		}
 
 		private void SaveSettings( )

@@ -32,17 +32,17 @@ def add_months(d, months):
 
 def _standards():
     # ICNIRP 1998 reference levels, device form: start frequency, then segments of
-    # (upper frequency in Hz, value, steepness); the limit is value * f^steepness.
+    # (upper frequency in Hz, value, steepness); the limit is value * f^steepness, in V/m (H as E = 377 * H).
     public = {"name": "ICNIRP 1998 public", "e_start": 100e3,
               "e": [[1e6, 87, 0], [10e6, 87e3, -0.5], [400e6, 28, 0], [2e9, 1.375e-3, 0.5], [300e9, 61, 0]],
               "h_start": 100e3,
-              "h": [[150e3, 5, 0], [10e6, 0.73e6, -1], [400e6, 0.073, 0], [2e9, 3.7e-6, 0.5], [300e9, 0.16, 0]]}
+              "h": [[150e3, 1885, 0], [10e6, 2.7521e8, -1], [400e6, 27.521, 0], [2e9, 1.3949e-3, 0.5], [300e9, 60.32, 0]]}
     occupational = {"name": "ICNIRP 1998 occupational", "e_start": 100e3,
                     "e": [[1e6, 610, 0], [10e6, 610e6, -1], [400e6, 61, 0], [2e9, 3e-3, 0.5], [300e9, 137, 0]],
                     "h_start": 100e3,
-                    "h": [[10e6, 1.6e6, -1], [400e6, 0.16, 0], [2e9, 8e-6, 0.5], [300e9, 0.36, 0]]}
+                    "h": [[10e6, 6.032e8, -1], [400e6, 60.32, 0], [2e9, 3.016e-3, 0.5], [300e9, 135.72, 0]]}
     user = {"name": "USER 10 V per m", "e_start": 100e3, "e": [[300e9, 10, 0]],
-            "h_start": 100e3, "h": [[300e9, 0.0265, 0]]}
+            "h_start": 100e3, "h": [[300e9, 10, 0]]}
     return {"user": user, "safety": [public, occupational]}
 
 

@@ -80,6 +80,8 @@ class Device:
             return b""
         try:
             return os.read(self.fd, 4096)
+        except BlockingIOError:    # the program reopened the port between select and read
+            return b""
         except OSError as e:
             if e.errno != errno.EIO:
                 raise

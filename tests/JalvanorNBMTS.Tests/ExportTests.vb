@@ -18,8 +18,9 @@ Public Class ExportTests
     Public Sub New()
         If CDictionary.DefaultDictionary Is Nothing Then CDictionary.CreateDefaultDictionary()
         If CDictionary.VariableDictionary Is Nothing Then CDictionary.VariableDictionary = New Dictionary(Of String, String)
-        ' the chart view sets the chart font when the program shows a dataset
+        ' the chart view sets the chart font and pens when the program shows a dataset
         If CChartHelpers.FontAxis Is Nothing Then CChartHelpers.FontAxis = SystemFonts.DefaultFont
+        CChartHelpers.InitPens()
         m_strOutputDir = Path.Combine(Path.GetTempPath(), "nbm-office-" & Guid.NewGuid().ToString("N"))
         Environment.SetEnvironmentVariable("OFFICE_STANDINS_DIR", m_strOutputDir)
     End Sub
@@ -115,6 +116,8 @@ Public Class ExportTests
         Header.DeviceSerialNumber = "A-0042"
         Header.ProbeProductName = "EF 0391"
         Header.ProbeSerialNumber = "P-77"
+        Header.ProbeEminA = 0.2F
+        Header.ProbeEmaxA = 200.0F
         Header.StoringDateTime = Stored
         Header.StandardName = "Safety A"
         Header.AutoZeroInterval = "OFF"

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -17,8 +18,16 @@ namespace NBM_TS.Tests
 {
 	/// <summary>the container's window doesn't draw beside other test windows (Mono's drawing is not thread safe)</summary>
 	[CollectionDefinition("Database", DisableParallelization = true)]
-	public class DatabaseCollection
+	public class DatabaseCollection : ICollectionFixture<DatabaseCollection.UiEnd>
 	{
+		/// <summary>ends the container's GUI thread after the collection, so that no later test's window draws beside it</summary>
+		public class UiEnd : IDisposable
+		{
+			public void Dispose()
+			{
+				DatabaseTests.EndUi();
+			}
+		}
 	}
 
 	/// <summary>
@@ -34,6 +43,7 @@ namespace NBM_TS.Tests
 		private static TaskViewContainerDatabase s_Tvc;
 		private readonly string m_strDir = Path.Combine(Path.GetTempPath(), "dbtest-" + Guid.NewGuid().ToString("N"));
 
+		private static Thread s_UiThread;
 		private static readonly ManualResetEvent s_Shown = StartUi();
 
 		/// <summary>the main window's part on its own GUI thread: dictionary, the container in a window, its tool bar groups and index</summary>
@@ -65,7 +75,16 @@ namespace NBM_TS.Tests
 			ui.IsBackground = true;
 			ui.SetApartmentState(ApartmentState.STA);
 			ui.Start();
+			s_UiThread = ui;
 			return Shown;
+		}
+
+		internal static void EndUi()
+		{
+			if (s_Form == null)
+				return;
+			s_Form.Invoke((MethodInvoker)s_Form.Close);
+			s_UiThread.Join(10000);
 		}
 
 		public DatabaseTests()
@@ -105,9 +124,17 @@ namespace NBM_TS.Tests
 			List<Form> Busy = new List<Form>();
 			System.Windows.Forms.Timer t = new System.Windows.Forms.Timer { Interval = 200 };
 			ExceptionDispatchInfo Error = null;
+			Stopwatch Watch = Stopwatch.StartNew();
 			t.Tick += delegate
 			{
-				Form f = Application.OpenForms.Cast<Form>().LastOrDefault(x => x != s_Form && x.Visible);
+				// only this thread's dialogs; one left unanswered fails the test instead of hanging it
+				Form f = Application.OpenForms.Cast<Form>().LastOrDefault(x => x != s_Form && x.Visible && !x.InvokeRequired);
+				if (f != null && Watch.ElapsedMilliseconds > 60000)
+				{
+					Error = Error ?? ExceptionDispatchInfo.Capture(new TimeoutException("dialog not answered: " + f.Text));
+					f.Close();
+					return;
+				}
 				object Dialog = f is Wizard && f.Controls.Count > 0 ? (object)f.Controls[0] : f;
 				if (f == null || Busy.Contains(f) || Dialog == LastDialog || q.Count == 0)
 					return;

@@ -1,13 +1,17 @@
 using System;
 using System.Collections.Generic;
+using System.Diagnostics;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Text;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using ICSharpCode.SharpZipLib.Zip;
 using Xunit;
 using Jalvanor.Constants.NBM;
+using Jalvanor.DeviceCommunication.NBM;
 using Jalvanor.NBM_TS;
 
 namespace NBM_TS.Tests
@@ -36,18 +40,30 @@ namespace NBM_TS.Tests
 			Queue<Action<Form>> q = new Queue<Action<Form>>(Answers);
 			object LastDialog = null;
 			Timer t = new Timer { Interval = 200 };
+			Exception Error = null;
+			Stopwatch Watch = Stopwatch.StartNew();
 			t.Tick += delegate
 			{
-				Form f = Application.OpenForms.Cast<Form>().LastOrDefault(x => x.Visible);
+				// only this thread's dialogs; one left unanswered fails the test instead of hanging it
+				Form f = Application.OpenForms.Cast<Form>().LastOrDefault(x => x.Visible && !x.InvokeRequired);
+				if (f != null && (Error != null || Watch.ElapsedMilliseconds > 60000))
+				{
+					Error = Error ?? new TimeoutException("dialog not answered: " + f.Text);
+					f.Close();
+					return;
+				}
 				object Dialog = f is Wizard && f.Controls.Count > 0 ? (object)f.Controls[0] : f;
 				if (f == null || Dialog == LastDialog || q.Count == 0)
 					return;
 				LastDialog = Dialog;
-				q.Dequeue()(f);
+				try { q.Dequeue()(f); }
+				catch (Exception e) { Error = e; }
 			};
 			t.Start();
 			try { Open(); }
 			finally { t.Dispose(); }
+			if (Error != null)
+				throw new Exception("dialog answer failed", Error);
 			Assert.Empty(q);
 		}
 
@@ -82,6 +98,63 @@ namespace NBM_TS.Tests
 				}
 			}
 			return strPath;
+		}
+
+		private static bool PumpUntil(Func<bool> Done, int Milliseconds)
+		{
+			Stopwatch Watch = Stopwatch.StartNew();
+			while (!Done() && Watch.ElapsedMilliseconds < Milliseconds)
+			{
+				Application.DoEvents();
+				System.Threading.Thread.Sleep(10);
+			}
+			return Done();
+		}
+
+		/// <summary>
+		/// runs Use with CSharedObjects.CommManager connected to the meter stand-in, its queues polled as the
+		/// main window polls them; State edits the stand-in's state file (JSON text) before
+		/// </summary>
+		private static void WithDevice(Func<string, string> State, Action<string> Use)
+		{
+			using (MainFormTests.DeviceStandIn Device = new MainFormTests.DeviceStandIn())
+			using (Timer Poll = new Timer { Interval = 10 })
+			{
+				File.WriteAllText(Device.StatePath, State(File.ReadAllText(Device.StatePath)));
+				System.Threading.Thread.Sleep(1000);  // the stand-in reloads it while idle
+				Poll.Tick += delegate { CSharedObjects.CommManager.PollQueues(); };
+				Poll.Start();
+				CSharedObjects.CommManager.Connect(Device.PortName);
+				try
+				{
+					Assert.True(PumpUntil(() => CSharedObjects.CommManager.IsConnected, 10000));
+					Use(Device.StatePath);
+				}
+				finally
+				{
+					CSharedObjects.CommManager.Disconnect();
+					PumpUntil(() => !CSharedObjects.CommManager.IsConnected, 5000);
+				}
+			}
+		}
+
+		/// <summary>the screen the stand-in draws from its state file now (stubs/nbm-device/screen.py)</summary>
+		private static Bitmap StandInScreen(string StatePath)
+		{
+			string strRoot = AppDomain.CurrentDomain.BaseDirectory;
+			while (!File.Exists(Path.Combine(strRoot, "stubs/nbm-device/screen.py")))
+				strRoot = Path.GetDirectoryName(strRoot.TrimEnd('/'));
+			ProcessStartInfo psi = new ProcessStartInfo("python3", "-c \"import sys, json, datetime; sys.path.insert(0, sys.argv[1]); import screen\n" +
+				"class D: pass\nd = D(); d.state = json.load(open(sys.argv[2])); d.started = d.zero_until = 0\n" +
+				"d.now = lambda: datetime.datetime.now() + datetime.timedelta(seconds=d.state['device']['clock_offset_s'])\n" +
+				"print(screen.screenshot(d, ''))\" \"" + Path.Combine(strRoot, "stubs/nbm-device") + "\" \"" + StatePath + "\"");
+			psi.UseShellExecute = false;
+			psi.RedirectStandardOutput = true;
+			Process p = Process.Start(psi);
+			string strHex = p.StandardOutput.ReadToEnd().Trim();
+			p.WaitForExit();
+			byte[] abBmp = Enumerable.Range(0, strHex.Length / 2).Select(i => Convert.ToByte(strHex.Substring(2 * i, 2), 16)).ToArray();
+			return new Bitmap(Image.FromStream(new MemoryStream(abBmp)));
 		}
 
 		#endregion
@@ -151,6 +224,131 @@ namespace NBM_TS.Tests
 			}
 
 			Assert.Equal(Expected, DevType);
+		}
+		[Fact]
+		public void ScreenshotWizardShowsTheScreenTheMeterSent()
+		{
+			// no probe: the screen shows "----", the battery and the clock (set to hh:mm:30, far from the next minute)
+			Func<string, string> State = s => new Regex("\"connected\": true").Replace(s, "\"connected\": false", 1)
+				.Replace("\"clock_offset_s\": 0,", "\"clock_offset_s\": " + (30 - DateTime.Now.Second) + ",");
+			Bitmap Shown = null, Sent = null;
+			string strStateAfter = null;
+			WithDevice(State, StatePath =>
+			{
+				WithDialogs(() => Wizard.ShowWizard("Bmp", new WSBmpDownloadGetBmp(), null),
+					f =>
+					{
+						if (PumpUntil(() => Find<Button>(f, "buttonWizardNext").Enabled, 10000))
+						{
+							Shown = new Bitmap(Find<PictureBox>(f, "pictureBox").Image);
+							Sent = StandInScreen(StatePath);  // drawn while the program has the remote control off
+						}
+						Click(f, "buttonWizardCancel");
+					});
+				strStateAfter = File.ReadAllText(StatePath);
+			});
+
+			Assert.Equal(new Size(240, 320), Shown.Size);
+			Assert.Equal(Sent.Size, Shown.Size);
+			for (int y = 0; y < Sent.Height; y++)
+				for (int x = 0; x < Sent.Width; x++)
+					Assert.True(Sent.GetPixel(x, y).ToArgb() == Shown.GetPixel(x, y).ToArgb(), "pixel " + x + "," + y);
+			Assert.Contains("\"remote\": \"ON_FREEZE\"", strStateAfter);
+		}
+
+		[Fact]
+		public void ChangedPreferenceIsInTheSettingsFileAndBackAfterLoading()
+		{
+			FieldInfo[] aFields = typeof(CApplicationSettings).GetFields(BindingFlags.Public | BindingFlags.Static);
+			object[] aOld = aFields.Select(f => f.GetValue(null)).ToArray();
+			string strPath = Path.GetTempFileName();
+			try
+			{
+				// as MainForm.LoadSettings prepares them
+				CApplicationSettings.DockWindowIndex = new CDockWindowSettings();
+				CApplicationSettings.DockWindowViewOptions = new CDockWindowSettings();
+				CApplicationSettings.DockWindowMeasParams = new CDockWindowSettings();
+				CApplicationSettings.DirectoryDatabase = CApplicationSettings.DirectoryExport = Path.GetTempPath();
+				CApplicationSettings.DirectoryDeviceSetups = CApplicationSettings.DirectoryStandards = Path.GetTempPath();
+
+				WithDialogs(() => ApplicationSettingsForm.ShowDialogStatic(),
+					f =>
+					{
+						Find<RadioButton>(f, "radioButtonColSepTab").PerformClick();
+						Find<TreeView>(f, "treeViewReport").Nodes.Cast<TreeNode>().Single(n => n.Text == CDictionary.GetDictionaryEntry("checkBoxReportGraph")).Checked = false;
+						Click(f, "buttonOK");
+					});
+				CApplicationSettings.SaveSettings(strPath);
+				string strFile = File.ReadAllText(strPath);
+				CApplicationSettings.eExportColumnSep = CApplicationSettings.teExportColumnSeparator.SEMICOLON;
+				CApplicationSettings.PrintReportGraphic = true;
+				CApplicationSettings.LoadSettings(strPath);
+
+				Assert.Contains("<eExportColumnSep>TAB</eExportColumnSep>", strFile);
+				Assert.Contains("<PrintReportGraphic>False</PrintReportGraphic>", strFile);
+				Assert.Equal("\t", CApplicationSettings.ExportColumnSeparator);
+				Assert.False(CApplicationSettings.PrintReportGraphic);
+			}
+			finally
+			{
+				for (int i = 0; i < aFields.Length; i++)
+					aFields[i].SetValue(null, aOld[i]);
+				File.Delete(strPath);
+			}
+		}
+
+		[Fact]
+		public void ActivationCodeIsRefusedAndDeactivationIsTaken()
+		{
+			List<string> lSent = new List<string>();
+			CommandSentDelegate OnSent = (sender, e) => lSent.Add(e.CommandString);
+			MethodInfo Select = typeof(ActivateOptionsBox).GetMethod("checkBox_Click", BindingFlags.NonPublic | BindingFlags.Instance);
+			Func<Form, string, CheckBox> Option = (f, Name) => Find<Control>(f, "panelOptions").Controls.OfType<CheckBox>().FirstOrDefault(c => c.Text == Name);
+			bool fRead = false, fReadAgain = false, fSpatialOn = true, fDataloggerOn = true;
+			string strStateAfter = null;
+			CSharedObjects.CommManager.CommandSent += OnSent;
+			try
+			{
+				WithDevice(s => s, StatePath =>
+				{
+					WithDialogs(ActivateOptionsBox.ShowDialogStatic,
+						f =>
+						{
+							if (!(fRead = PumpUntil(() => Find<Control>(f, "panelOptions").Controls.Count == 4, 10000)))
+							{
+								Click(f, "buttonClose");
+								return;
+							}
+							Select.Invoke(f, new object[] { Option(f, "Spatial averaging"), EventArgs.Empty });
+							foreach (string n in new[] { "1", "2", "3", "4" })
+								Find<TextBox>(f, "textBoxOC" + n).Text = "AB12";
+							Find<Button>(f, "buttonDeActivate").PerformClick();
+							Select.Invoke(f, new object[] { Option(f, "Datalogger"), EventArgs.Empty });
+							Click(f, "buttonDeActivate");
+						},
+						f => Click(f, "buttonYes"),
+						f =>
+						{
+							// after the deactivation the box reads the options again
+							fReadAgain = PumpUntil(() => Find<Control>(f, "panelOptions").Controls.Count == 4 && !Option(f, "Datalogger").Checked, 10000);
+							fSpatialOn = Option(f, "Spatial averaging").Checked;
+							fDataloggerOn = Option(f, "Datalogger").Checked;
+							Click(f, "buttonClose");
+						});
+					strStateAfter = File.ReadAllText(StatePath);
+				});
+			}
+			finally
+			{
+				CSharedObjects.CommManager.CommandSent -= OnSent;
+			}
+
+			Assert.True(fRead && fReadAgain);
+			Assert.Contains(lSent, c => c.StartsWith("DEV_OPTION 3,\"AB12AB12AB12AB12\""));
+			Assert.False(fSpatialOn);
+			Assert.Matches("\"Spatial averaging\",\\s*\"on\": false", strStateAfter);
+			Assert.False(fDataloggerOn);
+			Assert.Matches("\"Datalogger\",\\s*\"on\": false", strStateAfter);
 		}
 	}
 }

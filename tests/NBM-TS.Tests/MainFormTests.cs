@@ -56,7 +56,7 @@ namespace NBM_TS.Tests
 		/// shown main window; the window is closed afterwards (if Check hasn't). An error box of the
 		/// program, or a program that doesn't end, fails the test.
 		/// </summary>
-		private static void RunProgram(Action<MainForm> Check)
+		internal static void RunProgram(Action<MainForm> Check)
 		{
 			ExceptionDispatchInfo Failure = null;
 			string strSplash = null;
@@ -102,7 +102,7 @@ namespace NBM_TS.Tests
 			Assert.Contains("NBM-TS Version ", strSplash);
 		}
 
-		private static bool PumpUntil(Func<bool> Done, int Milliseconds)
+		internal static bool PumpUntil(Func<bool> Done, int Milliseconds)
 		{
 			Stopwatch Watch = Stopwatch.StartNew();
 			while (!Done() && Watch.ElapsedMilliseconds < Milliseconds)
@@ -113,7 +113,7 @@ namespace NBM_TS.Tests
 			return Done();
 		}
 
-		private static ToolStripMenuItem MenuItem(MainForm Form, string Text)
+		internal static ToolStripMenuItem MenuItem(MainForm Form, string Text)
 		{
 			return Form.MainMenuStrip.Items.OfType<ToolStripMenuItem>().Single(i => i.Text == Text);
 		}
@@ -123,13 +123,13 @@ namespace NBM_TS.Tests
 			return ((ToolStripMenuItem)Form.MainMenuStrip.Items[0]).DropDownItems[Name];
 		}
 
-		private static TaskViewContainerBase Container(MainForm Form, string Caption)
+		internal static TaskViewContainerBase Container(MainForm Form, string Caption)
 		{
 			return (TaskViewContainerBase)MenuItem(Form, Caption).Tag;
 		}
 
 		/// <summary>the control of a tool bar item, found in the container's tool bar groups</summary>
-		private static Control ToolBarItem(TaskViewContainerBase Container, string Name)
+		internal static Control ToolBarItem(TaskViewContainerBase Container, string Name)
 		{
 			Stack<DevComponents.DotNetBar.BaseItem> Items = new Stack<DevComponents.DotNetBar.BaseItem>(Container.ToolBarGroups);
 			while (Items.Count > 0)
@@ -286,7 +286,7 @@ namespace NBM_TS.Tests
 		}
 
 		/// <summary>the meter's stand-in (stubs/nbm-device, type 550 defaults) on a pty linked into a temp folder</summary>
-		private class DeviceStandIn : IDisposable
+		internal class DeviceStandIn : IDisposable
 		{
 			public readonly string Folder = Path.Combine(Path.GetTempPath(), "nbm-mainform-" + Guid.NewGuid().ToString("N"));
 			private Process m_Process;

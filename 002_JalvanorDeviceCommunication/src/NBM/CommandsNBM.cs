@@ -421,15 +421,15 @@ namespace Jalvanor.DeviceCommunication.NBM
                 {
                     switch (m_eUnit)
                     {
-                        case teNBM.V_M: 
+                        case teNBM.VpM: 
                             strCmd += "V/m"; break;
-                        case teNBM.A_M: 
+                        case teNBM.ApM: 
                             strCmd += "A/m"; break;
-                        case teNBM.MW_CMSQ: 
+                        case teNBM.mWpCCm: 
                             strCmd += "mW/cm^2"; break;
-                        case teNBM.W_MSQ: 
+                        case teNBM.WpCm: 
                             strCmd += "W/m^2"; break;
-                        case teNBM.MICRO_TESLA: 
+                        case teNBM.uT: 
                             strCmd += "uT"; break;
                     }
                 }

@@ -202,6 +202,7 @@ namespace Jalvanor.NBM_TS
       "PrintReportComment",
       "PrintReportPictures",
       "PrintReportTableValues",
+      "PrintReportGraphic",
       "PrintReportMeasParams",
       "PrintReportInfoOrder",
       "PrintReportPicturesOrder",

@@ -99,30 +99,30 @@ namespace Jalvanor.NBM_TS
 
             switch (Dataset.DatasetHeader.DatasetFineType)
             {
-                case teNBM.HISTORY_TYPE_SINGLE:
+                case teNBM.HST:
                     ExportDatasetHST();
                     break;
-                case teNBM.HISTORY_TYPE_TIMERANGE:
+                case teNBM.T1:
                     ExportDatasetT1();
                     break;
-                case teNBM.HISTORY_TYPE_CONSECUTIVE:
+                case teNBM.C1:
                     ExportDatasetC1();
                     break;
-                case teNBM.LONG_TERM_FIELD:
+                case teNBM.LFT:
                     ExportDatasetLFT();
                     break;
-                case teNBM.LONG_TERM_FIELD_SINGLE:
+                case teNBM.LFS:
                     ExportDatasetLFS();
                     break;
-                case teNBM.LONG_TERM_FIELD_PARAMS:
+                case teNBM.LFP:
                     ExportDatasetLFP();
                     break;
-                case teNBM.HISTORY_TYPE_POINTS_HF:
-                case teNBM.HISTORY_RECORD_POINTS_HF:
+                case teNBM.WPH:
+                case teNBM.WPH2:
                     ExportDatasetWPH();
                     break;
-                case teNBM.HISTORY_TYPE_DATARATE:
-                case teNBM.HISTORY_RECORD_DATARATE:
+                case teNBM.DCT_FIR:
+                case teNBM.DCT_FFT:
                     ExportDatasetDCT();
                     break;
             }
@@ -207,8 +207,8 @@ namespace Jalvanor.NBM_TS
                 datasetHeader.TempGraphResultsDisplay == teNBM.GRAPH_RESULT_DISPLAY_MAX)
             {
                 // WPH => W-Peak
-                if (datasetHeader.DatasetFineType == teNBM.HISTORY_TYPE_POINTS_HF ||
-                    datasetHeader.DatasetFineType == teNBM.HISTORY_RECORD_POINTS_HF)
+                if (datasetHeader.DatasetFineType == teNBM.WPH ||
+                    datasetHeader.DatasetFineType == teNBM.WPH2)
                 {
                     m_Graphics.DrawString(CDictionary.GetDictionaryEntry("labelW-Peak"), f, Brushes.Black, YLeft, y);
                 }
@@ -225,8 +225,8 @@ namespace Jalvanor.NBM_TS
                 datasetHeader.TempGraphResultsDisplay == teNBM.GRAPH_RESULT_DISPLAY_AVG)
             {
                 m_Graphics.DrawString("Avg:", f, Brushes.Black, YLeft, y);
-                if (datasetHeader.DatasetFineType == teNBM.LONG_TERM_FIELD_SINGLE ||
-                    datasetHeader.DatasetFineType == teNBM.LONG_TERM_FIELD_PARAMS)
+                if (datasetHeader.DatasetFineType == teNBM.LFS ||
+                    datasetHeader.DatasetFineType == teNBM.LFP)
                 {
                     m_Graphics.DrawString(m_strMarker1Val, f, Brushes.Black, YRight, y, sf);
                 }
@@ -248,9 +248,9 @@ namespace Jalvanor.NBM_TS
             if (datasetHeader.TempGraphResultsDisplay == teNBM.GRAPH_RESULT_DISPLAY_PEAK)
             {
                 string s1;
-                if (datasetHeader.DatasetFineType == teNBM.LONG_TERM_FIELD ||
-                    datasetHeader.DatasetFineType == teNBM.HISTORY_RECORD_DATARATE ||
-                    datasetHeader.DatasetFineType == teNBM.HISTORY_TYPE_DATARATE)
+                if (datasetHeader.DatasetFineType == teNBM.LFT ||
+                    datasetHeader.DatasetFineType == teNBM.DCT_FFT ||
+                    datasetHeader.DatasetFineType == teNBM.DCT_FIR)
                 {
                     if (datasetHeader.FreqMode == teNBM.TUNED_MODE_SCAN)
                     {
@@ -371,19 +371,19 @@ namespace Jalvanor.NBM_TS
             }
 
             // Beschriftung Y-Achse:
-            if (datasetHeader.DatasetFineType == teNBM.LONG_TERM_FIELD_SINGLE ||
-                datasetHeader.DatasetFineType == teNBM.LONG_TERM_FIELD_PARAMS ||
-                datasetHeader.DatasetFineType == teNBM.LONG_TERM_FIELD ||
-                datasetHeader.DatasetFineType == teNBM.HISTORY_RECORD_POINTS_HF ||
-                datasetHeader.DatasetFineType == teNBM.HISTORY_TYPE_POINTS_HF)
+            if (datasetHeader.DatasetFineType == teNBM.LFS ||
+                datasetHeader.DatasetFineType == teNBM.LFP ||
+                datasetHeader.DatasetFineType == teNBM.LFT ||
+                datasetHeader.DatasetFineType == teNBM.WPH2 ||
+                datasetHeader.DatasetFineType == teNBM.WPH)
             {
                 teNBM eRT = CSharedObjects.GetEHPResultTyp(datasetHeader.FieldTyp);
                 s = CDictionary.GetDictionaryEntry(eRT.ToString());
             }
             else
             {
-                if (datasetHeader.DatasetFineType == teNBM.HISTORY_TYPE_DATARATE ||
-                    datasetHeader.DatasetFineType == teNBM.HISTORY_RECORD_DATARATE)
+                if (datasetHeader.DatasetFineType == teNBM.DCT_FIR ||
+                    datasetHeader.DatasetFineType == teNBM.DCT_FFT)
                 {
                     teNBM eRT = CSharedObjects.GetHP01ResultTyp(datasetHeader.FieldTyp);
                     s = CDictionary.GetDictionaryEntry(eRT.ToString());
@@ -415,8 +415,8 @@ namespace Jalvanor.NBM_TS
 
             // Beschriftung X-Achse:
             DateTime dt = datasetHeader.StoringDateTime;
-            if (datasetHeader.DatasetFineType == teNBM.LONG_TERM_FIELD_SINGLE ||
-                datasetHeader.DatasetFineType == teNBM.LONG_TERM_FIELD_PARAMS)
+            if (datasetHeader.DatasetFineType == teNBM.LFS ||
+                datasetHeader.DatasetFineType == teNBM.LFP)
             {
                 s = CSharedObjects.FreqToVariableTriadStringEHP(datasetHeader.Span, datasetHeader.TempXMin);
             }
@@ -427,8 +427,8 @@ namespace Jalvanor.NBM_TS
             sfCenter.Alignment = StringAlignment.Center;
             m_Graphics.DrawString(s, f, Brushes.Black, m_rYAxisLabelWidth + m_rYAxisWidth, y + m_gpYAxis.Height, sfCenter);
 
-            if (datasetHeader.DatasetFineType == teNBM.LONG_TERM_FIELD_SINGLE ||
-                datasetHeader.DatasetFineType == teNBM.LONG_TERM_FIELD_PARAMS)
+            if (datasetHeader.DatasetFineType == teNBM.LFS ||
+                datasetHeader.DatasetFineType == teNBM.LFP)
             {
                 s = CChartHelpers.GetXFreqScalingString(datasetHeader.TempXMin,
                                                        datasetHeader.TempXMax,
@@ -443,8 +443,8 @@ namespace Jalvanor.NBM_TS
             sfCenter.Alignment = StringAlignment.Center;
             m_Graphics.DrawString(s, f, Brushes.Black, m_rYAxisLabelWidth + m_rYAxisWidth + m_gpGraph.Width / 2.0f, y + m_gpYAxis.Height, sfCenter);
 
-            if (datasetHeader.DatasetFineType == teNBM.LONG_TERM_FIELD_SINGLE ||
-                datasetHeader.DatasetFineType == teNBM.LONG_TERM_FIELD_PARAMS)
+            if (datasetHeader.DatasetFineType == teNBM.LFS ||
+                datasetHeader.DatasetFineType == teNBM.LFP)
             {
                 s = CSharedObjects.FreqToVariableTriadStringEHP(datasetHeader.Span,
                                                                 datasetHeader.TempXMax);

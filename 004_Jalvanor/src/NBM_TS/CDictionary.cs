@@ -41,13 +41,14 @@ namespace Jalvanor.NBM_TS
       #region General buttons and modes
 
       DefaultDictionary.Add(teNBM.OK.ToString(), "OK");
-      DefaultDictionary.Add(teNBM.ResultNormal.ToString(), "Normal");
-      DefaultDictionary.Add(teNBM.ResultXYZ.ToString(), "XYZ");
-      DefaultDictionary.Add(teNBM.ResultHistory.ToString(), "History");
-      DefaultDictionary.Add(teNBM.ResultMonitor.ToString(), "Monitor");
-      DefaultDictionary.Add(teNBM.ResultSpatial.ToString(), "Spatial Avg");
-      DefaultDictionary.Add(teNBM.ResultCond.ToString(), "Conditional");
-      DefaultDictionary.Add(teNBM.ResultTimer.ToString(), "Timer");
+      DefaultDictionary.Add(teNBM.NOR.ToString(), "Normal");
+      DefaultDictionary.Add(teNBM.XYZ.ToString(), "XYZ");
+      DefaultDictionary.Add(teNBM.HST.ToString(), "History");
+      DefaultDictionary.Add(teNBM.MON.ToString(), "Monitor");
+      DefaultDictionary.Add(teNBM.SPA.ToString(), "Spatial Avg");
+      DefaultDictionary.Add(teNBM.CON.ToString(), "Conditional");
+      DefaultDictionary.Add(teNBM.TIM.ToString(), "Timer");
+      DefaultDictionary.Add(teNBM._STD_MEASUREMENT_550.ToString(), "Standard");
       DefaultDictionary.Add("CORRUPT", "corrupt");
       DefaultDictionary.Add(teNBM.ModeOn.ToString(), "On");
       DefaultDictionary.Add(teNBM.ModeOff.ToString(), "Off");
@@ -624,6 +625,9 @@ namespace Jalvanor.NBM_TS
       DefaultDictionary.Add(teNBM.ModeContinuous.ToString(), "Continuous");
       DefaultDictionary.Add(teNBM.ModeDiscrete.ToString(), "Discrete");
       DefaultDictionary.Add(teNBM.ModePermanent.ToString(), "Permanent");
+      DefaultDictionary.Add(teNBM.AMOUNT.ToString(), "Amount");
+      DefaultDictionary.Add(teNBM.NORMAL.ToString(), "Normal");
+      DefaultDictionary.Add(teNBM.SHAPED.ToString(), "Shaped");
       DefaultDictionary.Add(teNBM.MeasPostAvg.ToString(), "Post-Average");
       DefaultDictionary.Add("labelPostAvgTime", "Post-Average Time");
       DefaultDictionary.Add("ribbonBarInfo", "Info");

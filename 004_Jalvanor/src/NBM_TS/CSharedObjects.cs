@@ -257,7 +257,7 @@ namespace Jalvanor.NBM_TS
 			switch ( Unit )
 			{
 				case teNBM.V_m: case teNBM.EHP_V_m: case teNBM.eV_m: case teNBM.V_PER_M: case teNBM.V_M: case teNBM.VpM:
-				case teNBM.Volt_Pr_Meter: case teNBM.UNIT_V_PER_M: case teNBM.EUN_V_PER_M: case teNBM.UNIT_schwachfeld_Vm:
+				case teNBM.Volt_Pr_Meter: case teNBM.UNIT_V_PER_M: case teNBM.EUN_V_PER_M:
 				case teNBM.DT_E: case teNBM.eNBM_fieldstrength: case teNBM.unit_V:
 				case teNBM.UNIT_BASE: case teNBM.ThisIsFactor: case teNBM.FieldStrengthHcomb:	// values kept in the base unit
 					return 0;
@@ -289,6 +289,7 @@ namespace Jalvanor.NBM_TS
 				case teNBM.HP01_kG:
 					return 13;
 				case teNBM.V2_m2: case teNBM.EHP_V2_m2: case teNBM.V2_Pr_m2: case teNBM.Volt_Pr_MeterSquare:
+				case teNBM.UNIT_schwachfeld_Vm:	// the live measurement's values: squared field strengths
 					return 14;
 				case teNBM.EHP_A2_m2:
 					return 15;

@@ -39,6 +39,17 @@ namespace Jalvanor.NBM_TS
             {
                 base.OnCellMouseDown(e);
             }
+        }
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            // Mono selects the row after OnCellMouseDown, still within OnMouseDown; a click on the selection cell keeps the marked row
+            HitTestInfo hti = HitTest(e.X, e.Y);
+            if (hti.RowIndex >= 0 && hti.ColumnIndex >= 0 && Columns[hti.ColumnIndex].Name == "ColumnIndexSel")
+            {
+                OnCellMouseDown(new DataGridViewCellMouseEventArgs(hti.ColumnIndex, hti.RowIndex, e.X, e.Y, e));
+                return;
+            }
+            base.OnMouseDown(e);
             m_fUserSelection = false;
         }
         protected override void OnCellMouseUp(DataGridViewCellMouseEventArgs e)
