@@ -16,104 +16,52 @@ using Jalvanor.Site;
 
 namespace NBM_TS.Tests
 {
-	/// <summary>the container's window doesn't draw beside other test windows (Mono's drawing is not thread safe)</summary>
-	[CollectionDefinition("Database", DisableParallelization = true)]
-	public class DatabaseCollection : ICollectionFixture<DatabaseCollection.UiEnd>
-	{
-		/// <summary>ends the container's GUI thread after the collection, so that no later test's window draws beside it</summary>
-		public class UiEnd : IDisposable
-		{
-			public void Dispose()
-			{
-				DatabaseTests.EndUi();
-			}
-		}
-	}
-
 	/// <summary>
 	/// The Database container over CSharedObjects.DatasetArchive (a temp *.nbd filled with datasets
 	/// made by the library's classes), its device filter, delete wizard, CSV and zip export/import
-	/// and the sites wizard. As in the program, one container lives for all tests, on one GUI thread;
-	/// dialogs are answered by a timer the way a user would answer them.
+	/// and the sites wizard. Each test shows the container in a window of its own thread (Mono's
+	/// WinForms is not thread safe); dialogs are answered by a timer the way a user would answer them.
 	/// </summary>
-	[Collection("Database")]
 	public class DatabaseTests : IDisposable
 	{
 		private static Form s_Form;
 		private static TaskViewContainerDatabase s_Tvc;
 		private readonly string m_strDir = Path.Combine(Path.GetTempPath(), "dbtest-" + Guid.NewGuid().ToString("N"));
 
-		private static Thread s_UiThread;
-		private static readonly ManualResetEvent s_Shown = StartUi();
-
-		/// <summary>the main window's part on its own GUI thread: dictionary, the container in a window, its tool bar groups and index</summary>
-		private static ManualResetEvent StartUi()
-		{
-			ManualResetEvent Shown = new ManualResetEvent(false);
-			Thread ui = new Thread(delegate()
-			{
-				CDictionary.CreateDefaultDictionary();
-				CDictionary.VariableDictionary = new Dictionary<string, string>();
-				Form f = new Form { Size = new Size(1200, 800) };
-				TaskViewContainerDatabase tvc = new TaskViewContainerDatabase { Dock = DockStyle.Fill };
-				Panel left = new Panel { Dock = DockStyle.Left, Width = 330 };
-				DevComponents.DotNetBar.Bar bar = new DevComponents.DotNetBar.Bar { Dock = DockStyle.Top, Height = 70 };
-				f.Controls.Add(tvc);
-				f.Controls.Add(left);
-				f.Controls.Add(bar);
-				f.Shown += delegate
-				{
-					bar.Items.AddRange(tvc.ToolBarGroups);
-					left.Controls.Add(tvc.DockWindowIndexContent);
-					tvc.BecomeActive();
-					s_Form = f;
-					s_Tvc = tvc;
-					Shown.Set();
-				};
-				Application.Run(f);
-			});
-			ui.IsBackground = true;
-			ui.SetApartmentState(ApartmentState.STA);
-			ui.Start();
-			s_UiThread = ui;
-			return Shown;
-		}
-
-		internal static void EndUi()
-		{
-			if (s_Form == null)
-				return;
-			s_Form.Invoke((MethodInvoker)s_Form.Close);
-			s_UiThread.Join(10000);
-		}
-
+		/// <summary>the main window's part: dictionary, the container in a window, its tool bar groups and index</summary>
 		public DatabaseTests()
 		{
 			Directory.CreateDirectory(m_strDir);
 			CApplicationSettings.DirectoryExport = m_strDir;
-			Assert.True(s_Shown.WaitOne(60000));
-			Ui(delegate { Tabs.SelectedTabIndex = 0; });
+			CDictionary.CreateDefaultDictionary();
+			CDictionary.VariableDictionary = new Dictionary<string, string>();
+			s_Form = new Form { Size = new Size(1200, 800) };
+			s_Tvc = new TaskViewContainerDatabase { Dock = DockStyle.Fill };
+			Panel left = new Panel { Dock = DockStyle.Left, Width = 330 };
+			DevComponents.DotNetBar.Bar bar = new DevComponents.DotNetBar.Bar { Dock = DockStyle.Top, Height = 70 };
+			s_Form.Controls.Add(s_Tvc);
+			s_Form.Controls.Add(left);
+			s_Form.Controls.Add(bar);
+			s_Form.Show();
+			bar.Items.AddRange(s_Tvc.ToolBarGroups);
+			left.Controls.Add(s_Tvc.DockWindowIndexContent);
+			s_Tvc.BecomeActive();
+			Application.DoEvents();
 		}
 
 		public void Dispose()
 		{
-			Ui(delegate { CSharedObjects.DatasetArchive.CloseArchive(); });
+			CSharedObjects.DatasetArchive.CloseArchive();
+			s_Form.Dispose();
 			Directory.Delete(m_strDir, true);
 		}
 
 		#region Helpers
 
-		/// <summary>runs the action on the GUI thread, its assertions fail the test</summary>
+		/// <summary>runs the action as the window's thread (the test's own)</summary>
 		private static void Ui(Action Action)
 		{
-			ExceptionDispatchInfo Error = null;
-			s_Form.Invoke((MethodInvoker)delegate
-			{
-				try { Action(); }
-				catch (Exception e) { Error = ExceptionDispatchInfo.Capture(e); }
-			});
-			if (Error != null)
-				Error.Throw();
+			Action();
 		}
 
 		/// <summary>opens Action's dialogs one by one (a wizard: each of its states) and answers each with the next handler</summary>
