@@ -60,6 +60,9 @@ namespace Jalvanor.NBM_TS
       DefaultDictionary.Add(teNBM.MeasAverageRT.ToString(), "Average");
       DefaultDictionary.Add(teNBM.MeasMaxHoldRT.ToString(), "Max Hold");
       DefaultDictionary.Add(teNBM.MeasMaxAvgRT.ToString(), "Max Avg");
+      DefaultDictionary.Add(teNBM.ACT.ToString(), "Actual");	// result and field types as datasets carry them
+      DefaultDictionary.Add(teNBM.AVG.ToString(), "Average");
+      DefaultDictionary.Add(teNBM.MAX.ToString(), "Max Hold");
       DefaultDictionary.Add(teNBM.MeasMax.ToString(), "Maximum");
       DefaultDictionary.Add(teNBM.MeasMin.ToString(), "Minimum");
       DefaultDictionary.Add(teNBM.MeasIntervalAVG.ToString(), "Interval AVG");
@@ -67,6 +70,8 @@ namespace Jalvanor.NBM_TS
       DefaultDictionary.Add(teNBM.FieldE.ToString(), "E-Field");
       DefaultDictionary.Add(teNBM.FieldH.ToString(), "H-Field");
       DefaultDictionary.Add(teNBM.FieldS.ToString(), "S-Field");
+      DefaultDictionary.Add(teNBM.E.ToString(), "E-Field");
+      DefaultDictionary.Add(teNBM.H.ToString(), "H-Field");
 
       DefaultDictionary.Add(teNBM.ParFactory.ToString(), "Factory");
       DefaultDictionary.Add(teNBM.ParUser.ToString(), "User");

@@ -94,13 +94,17 @@ namespace Jalvanor.NBM_TS
 			this.labelProgress.Text = m_strProgressText.Replace("$01$", m_nExportedImportedItems.ToString()).Replace("$02$", m_nItems.ToString());
 		}
 
-		protected override void OnShown(EventArgs e)
+		protected override void OnVisibleChanged(EventArgs e)
 		{
-			base.OnShown(e);
+			base.OnVisibleChanged(e);
+			ExportImportDelegate ExportImport = m_ExportImport;
+			if (!Visible || ExportImport == null)	// Shown comes only the first time: the box is shown again
+				return;
+			m_ExportImport = null;
 			Application.DoEvents();
 			try
 			{
-				m_ExportImport();
+				ExportImport();
 			}
 			finally
 			{
