@@ -65,6 +65,8 @@ def default_state(dev_type):
     device.firmware      the program reads 550 setups by blocks from V2.1.8 on and measures with GPS
                          (MEAS_START_CIB_EXT0) from V2.2.4 on
     device.form          BIG (550) or SMALL (520), as DEVICE_INFO? reports it
+    device.product_name  holds the type as the program's setup files name it (DeviceType "NBM-520"):
+                         the program sends an opened 520 setup file only to a device whose name holds it
     device.power         "external" makes POWER_MODE? answer POWERINFO_EXT (the firmware update
                          wants it), anything else BATTERY
     device.clock_offset_s  the device clock against the PC clock
@@ -86,7 +88,7 @@ def default_state(dev_type):
     return {
         "device_type": dev_type,
         "device": {
-            "product_name": "Jalvanor " + dev_type, "production_id": "2401/0017",
+            "product_name": "Jalvanor NBM-" + dev_type, "production_id": "2401/0017",
             "serial_number": ("B-" if big else "S-") + "00142", "device_id": dev_type + "-1",
             "form": "BIG" if big else "SMALL",
             "firmware": "V2.3.0" if big else "V1.4.2", "updater_version": "V1.05",

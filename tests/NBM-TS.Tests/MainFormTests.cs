@@ -285,20 +285,20 @@ namespace NBM_TS.Tests
 			}
 		}
 
-		/// <summary>the meter's stand-in (stubs/nbm-device, type 550 defaults) on a pty linked into a temp folder</summary>
+		/// <summary>the meter's stand-in (stubs/nbm-device, type 550 or Type defaults) on a pty linked into a temp folder</summary>
 		internal class DeviceStandIn : IDisposable
 		{
 			public readonly string Folder = Path.Combine(Path.GetTempPath(), "nbm-mainform-" + Guid.NewGuid().ToString("N"));
 			private Process m_Process;
 
-			public DeviceStandIn()
+			public DeviceStandIn(string Type = "550")
 			{
 				string strRoot = AppDomain.CurrentDomain.BaseDirectory;
 				while (!File.Exists(Path.Combine(strRoot, "stubs/nbm-device/start-device.sh")))
 					strRoot = Path.GetDirectoryName(strRoot.TrimEnd('/'));
 				Directory.CreateDirectory(Folder);
-				ProcessStartInfo psi = new ProcessStartInfo("bash", string.Format("\"{0}/stubs/nbm-device/start-device.sh\" --type 550 --link \"{1}\" --state \"{2}\"",
-					strRoot, PortName, StatePath));
+				ProcessStartInfo psi = new ProcessStartInfo("bash", string.Format("\"{0}/stubs/nbm-device/start-device.sh\" --type {3} --link \"{1}\" --state \"{2}\"",
+					strRoot, PortName, StatePath, Type));
 				psi.UseShellExecute = false;
 				m_Process = Process.Start(psi);
 				for (int i = 0; i < 200 && !(File.Exists(PortName) && File.Exists(StatePath)); i++)

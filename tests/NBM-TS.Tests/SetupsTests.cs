@@ -1,0 +1,291 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Xunit;
+using Jalvanor.Constants.NBM;
+using Jalvanor.NBM_TS;
+using Jalvanor.Setup.NBM;
+
+namespace NBM_TS.Tests
+{
+	/// <summary>
+	/// Configuration > Setups from the program's start with the meter's stand-in: setups read from
+	/// the meter, edited, saved, opened and sent arrive in the stand-in's state; a setup of the other
+	/// device type is refused. Dialogs (file, name, messages) are answered by a timer as a user would.
+	/// </summary>
+	[Collection("MainForm")]
+	public class SetupsTests : IDisposable
+	{
+		private readonly string m_strSettingsPath = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + "/JalvanorSafety/NBM-TS/Settings.xml";
+		private readonly byte[] m_abUserSettings;
+		private readonly string m_strFolder = Path.Combine(Path.GetTempPath(), "nbm-setups-" + Guid.NewGuid().ToString("N"));
+		private string m_strFile;
+		private string m_strName;
+		private readonly List<string> m_lMessages = new List<string>();
+
+		public SetupsTests()
+		{
+			if (File.Exists(m_strSettingsPath))
+			{
+				m_abUserSettings = File.ReadAllBytes(m_strSettingsPath);
+				File.Delete(m_strSettingsPath);
+			}
+			Directory.CreateDirectory(m_strFolder);
+			CApplicationSettings.StartWithTVC = 10;
+		}
+
+		public void Dispose()
+		{
+			if (m_abUserSettings != null)
+				File.WriteAllBytes(m_strSettingsPath, m_abUserSettings);
+			else if (File.Exists(m_strSettingsPath))
+				File.Delete(m_strSettingsPath);
+			Directory.Delete(m_strFolder, true);
+			OKBox.MainForm = ThreeButtonBox.MainForm = YesNoBox.MainForm = null;
+		}
+
+		#region Helpers
+
+		/// <summary>connects to the stand-in and shows Configuration > Setups, which reads the setups</summary>
+		private static TaskViewSetups ConnectAndShowSetups(MainForm Form, MainFormTests.DeviceStandIn Device)
+		{
+			TaskViewContainerBase Config = MainFormTests.Container(Form, "Configuration");
+			bool fFinished = false;
+			MainFormInitialCmdsFinishedDelegate Finished = delegate { fFinished = true; };
+			CSharedObjects.MainFormInitialCmdsFinished += Finished;
+			try
+			{
+				((Button)MainFormTests.ToolBarItem(Config, "buttonItemConnect")).PerformClick();
+				Assert.True(MainFormTests.PumpUntil(() => fFinished, 20000), "not connected");
+			}
+			finally
+			{
+				CSharedObjects.MainFormInitialCmdsFinished -= Finished;
+			}
+			DevComponents.DotNetBar.TabControl Tabs = Config.Controls.OfType<DevComponents.DotNetBar.TabControl>().Single();
+			Tabs.SelectedTab = Tabs.Tabs.Cast<DevComponents.DotNetBar.TabItem>().Single(t => t.Text == "Setups");
+			return (TaskViewSetups)Config.SelectedTaskView;
+		}
+
+		private static void ClickToolBar(MainForm Form, string Name)
+		{
+			Control Button = MainFormTests.ToolBarItem(MainFormTests.Container(Form, "Configuration"), Name);
+			Assert.True(Button.Enabled, Name);
+			((Button)Button).PerformClick();
+		}
+
+		private static T Find<T>(Control Parent) where T : Control
+		{
+			foreach (Control c in Parent.Controls)
+			{
+				if (c is T)
+					return (T)c;
+				T Found = Find<T>(c);
+				if (Found != null)
+					return Found;
+			}
+			return null;
+		}
+
+		/// <summary>
+		/// answers the dialogs of this thread while the test runs: a file dialog gets m_strFile, the
+		/// setup name box m_strName, a message box is noted in m_lMessages and closed
+		/// </summary>
+		private System.Windows.Forms.Timer AnswerDialogs(TaskViewSetups View)
+		{
+			HashSet<Form> Answered = new HashSet<Form>();
+			BindingFlags Private = BindingFlags.Instance | BindingFlags.NonPublic;
+			System.Windows.Forms.Timer t = new System.Windows.Forms.Timer { Interval = 100 };
+			t.Tick += delegate
+			{
+				Answered.RemoveWhere(x => !x.Visible);    // the name box is shown again as the same form
+				foreach (Form f in Application.OpenForms.Cast<Form>().Where(x => x.Visible && !x.InvokeRequired && !Answered.Contains(x)).ToArray())
+				{
+					foreach (string strDialog in new[] { "saveFileDialog", "openFileDialog" })
+					{
+						FileDialog Dialog = (FileDialog)typeof(TaskViewSetups).GetField(strDialog, Private).GetValue(View);
+						if (typeof(FileDialog).GetField("form", Private).GetValue(Dialog) == f)
+						{
+							Answered.Add(f);
+							((ComboBox)typeof(FileDialog).GetField("fileNameComboBox", Private).GetValue(Dialog)).Text = m_strFile;
+							Button Ok = (Button)typeof(FileDialog).GetField("openSaveButton", Private).GetValue(Dialog);
+							f.BeginInvoke((Action)delegate { Ok.PerformClick(); });
+						}
+					}
+					if (f is EditSetupNameBox)
+					{
+						Answered.Add(f);
+						f.Controls.Find("textBoxName", true)[0].Text = m_strName;
+						f.BeginInvoke((Action)delegate { ((Button)f.Controls.Find("buttonOK", true)[0]).PerformClick(); });
+					}
+					if (f is OKBox || f is YesNoBox)
+					{
+						Answered.Add(f);
+						if (f is OKBox)
+							m_lMessages.Add(f.Controls.Find("labelText", true)[0].Text.TrimEnd());
+						f.DialogResult = f is OKBox ? DialogResult.OK : DialogResult.Yes;
+					}
+				}
+			};
+			t.Start();
+			return t;
+		}
+
+		private static IEnumerable<string> Texts(Control Parent)
+		{
+			foreach (Control c in Parent.Controls)
+			{
+				yield return c.Text;
+				foreach (string strText in Texts(c))
+					yield return strText;
+			}
+		}
+
+		/// <summary>picks an entry of the program's combobox as a user does, in its drop-down list</summary>
+		private static void Pick(Control Parent, string Name, int Index)
+		{
+			Find<ComboBox>(Parent.Controls.Find(Name, true)[0]).SelectedIndex = Index;
+		}
+
+		private void OpenAsStartArgument(MainForm Form, string Path)
+		{
+			BindingFlags Private = BindingFlags.Instance | BindingFlags.NonPublic;
+			typeof(MainForm).GetField("m_astrStartArgs", Private).SetValue(Form, new[] { Path });
+			typeof(MainForm).GetMethod("ProcessStartArgs", Private).Invoke(Form, null);
+		}
+
+		private string SetupsOfMeter(MainFormTests.DeviceStandIn Device)
+		{
+			string strState = File.ReadAllText(Device.StatePath);
+			return strState.Substring(strState.IndexOf("\"setups\""));
+		}
+
+		#endregion
+
+		[Fact]
+		public void Setups550ReadRenamedSavedOpenedAndSentArriveInTheMeter()
+		{
+			using (MainFormTests.DeviceStandIn Device = new MainFormTests.DeviceStandIn())
+			{
+				CApplicationSettings.SelectedCOMPort = CSharedObjects.AutoScanString;
+				CApplicationSettings.LastSuccessfulCOMPort = Device.PortName;
+				MainFormTests.RunProgram(delegate(MainForm Form)
+				{
+					TaskViewSetups View = ConnectAndShowSetups(Form, Device);
+					using (AnswerDialogs(View))
+					{
+						Setups550Control Control = Find<Setups550Control>(View);
+						Assert.True(MainFormTests.PumpUntil(() => Control.SetupsDisplayState == TaskViewSetups.teSetupsDisplayState.READ_OUT_SETUP, 20000), "not read");
+						Assert.Contains("Outdoor 1 min", Texts(Control));
+
+						m_strName = "Roof";
+						((DevComponents.DotNetBar.ButtonX)Control.Controls.Find("buttonSetupName1", true)[0]).PerformClick();
+						m_strFile = Path.Combine(m_strFolder, "site.nbc");
+						ClickToolBar(Form, "buttonItemSave");
+						Version FWVersion;
+						string strType;
+						CSetup550[] aSaved = (CSetup550[])CSetupSet.LoadSetups(Path.Combine(m_strFolder, "550_site.nbc"), out FWVersion, out strType);
+						Assert.Equal("NBM-550", strType);
+						Assert.Equal(new[] { "Default", "Roof", "WLAN 2.4 GHz" }, aSaved.Take(3).Select(s => s.SuLabel));
+						Assert.Equal(2.45e9, aSaved[2].Freq);
+						Assert.Equal(teNBM.OFF, aSaved[3].SetupAssignment);
+						Assert.DoesNotContain("Roof", SetupsOfMeter(Device));
+
+						// renamed again, then the file is opened: the file's name comes back and is sent
+						m_strName = "Cellar";
+						((DevComponents.DotNetBar.ButtonX)Control.Controls.Find("buttonSetupName1", true)[0]).PerformClick();
+						m_strFile = Path.Combine(m_strFolder, "550_site.nbc");
+						ClickToolBar(Form, "buttonItemOpen");
+						Assert.Contains("Roof", Texts(Control));
+						Assert.DoesNotContain("Cellar", Texts(Control));
+						ClickToolBar(Form, "buttonItemSendToDevice");
+						Assert.True(MainFormTests.PumpUntil(() => m_lMessages.Count > 0, 20000), "no answer to sending");
+						Assert.Equal(new[] { CDictionary.GetDictionaryEntry("SetupsSentText") }, m_lMessages);
+						Assert.Contains("\"sSetupLabel\": \"Roof\"", SetupsOfMeter(Device));
+						Assert.Contains("\"f64Freq\": \"2450000000\"", SetupsOfMeter(Device));
+					}
+				});
+			}
+		}
+
+		[Fact]
+		public void Setup520ReadEditedSavedOpenedAsStartArgumentAndSentArrivesInTheMeter()
+		{
+			using (MainFormTests.DeviceStandIn Device = new MainFormTests.DeviceStandIn("520"))
+			{
+				CApplicationSettings.SelectedCOMPort = CSharedObjects.AutoScanString;
+				CApplicationSettings.LastSuccessfulCOMPort = Device.PortName;
+				MainFormTests.RunProgram(delegate(MainForm Form)
+				{
+					TaskViewSetups View = ConnectAndShowSetups(Form, Device);
+					using (AnswerDialogs(View))
+					{
+						Setups520Control Control = Find<Setups520Control>(View);
+						Assert.True(MainFormTests.PumpUntil(() => Control.SetupsDisplayState == TaskViewSetups.teSetupsDisplayState.READ_OUT_SETUP, 20000), "not read");
+						Combobox Unit = (Combobox)Control.Controls.Find("comboboxUnit", true)[0];
+						Assert.Equal(teNBM.VpM, Unit.SelectedValue);
+
+						Pick(Control, "comboboxUnit", 2);
+						Pick(Control, "comboboxAutoPower", 3);
+						m_strFile = Path.Combine(m_strFolder, "site.nbc");
+						ClickToolBar(Form, "buttonItemSave");
+						string strSaved = Path.Combine(m_strFolder, "520_site.nbc");
+						Version FWVersion;
+						string strType;
+						CSetup520 Saved = ((CSetup520[])CSetupSet.LoadSetups(strSaved, out FWVersion, out strType)).Single();
+						Assert.Equal("NBM-520", strType);
+						Assert.Equal(teNBM.mWpCCm, Saved.Unit);
+						Assert.Equal(60, Saved.AutoPowerOff);
+
+						Pick(Control, "comboboxUnit", 0);
+						OpenAsStartArgument(Form, strSaved);
+						Assert.Equal(teNBM.mWpCCm, Unit.SelectedValue);
+						ClickToolBar(Form, "buttonItemSendToDevice");
+						Assert.True(MainFormTests.PumpUntil(() => m_lMessages.Count > 0, 20000), "no answer to sending");
+						Assert.Equal(new[] { CDictionary.GetDictionaryEntry("SetupsSentText") }, m_lMessages);
+						string strState = File.ReadAllText(Device.StatePath);
+						Assert.Contains("\"eUnit\": \"mW/cm^2\"", strState);
+						Assert.Contains("\"eAutoPwOff\": \"60\"", strState);
+					}
+				});
+			}
+		}
+
+		[Theory]
+		[InlineData("550", "520_FactorySetup.nbc")]
+		[InlineData("520", "550_other.nbc")]
+		public void SetupOfAnotherDeviceTypeIsNotSent(string DeviceType, string FileName)
+		{
+			string strFile = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, FileName);
+			if (!File.Exists(strFile))
+			{
+				strFile = Path.Combine(m_strFolder, FileName);
+				CSetupSet.SaveSetups(strFile, new[] { new CSetup550 { SuLabel = "Other" } }, false, new Version(1, 4, 2));
+			}
+			using (MainFormTests.DeviceStandIn Device = new MainFormTests.DeviceStandIn(DeviceType))
+			{
+				CApplicationSettings.SelectedCOMPort = CSharedObjects.AutoScanString;
+				CApplicationSettings.LastSuccessfulCOMPort = Device.PortName;
+				MainFormTests.RunProgram(delegate(MainForm Form)
+				{
+					TaskViewSetups View = ConnectAndShowSetups(Form, Device);
+					using (AnswerDialogs(View))
+					{
+						TaskViewSetups.teSetupsDisplayState ReadOut = TaskViewSetups.teSetupsDisplayState.READ_OUT_SETUP;
+						Assert.True(MainFormTests.PumpUntil(() => Find<Setups550Control>(View).SetupsDisplayState == ReadOut || Find<Setups520Control>(View).SetupsDisplayState == ReadOut, 20000), "not read");
+						string strState = File.ReadAllText(Device.StatePath);
+						OpenAsStartArgument(Form, strFile);
+						ClickToolBar(Form, "buttonItemSendToDevice");
+						Assert.True(MainFormTests.PumpUntil(() => m_lMessages.Count > 0, 5000), "no message");
+						Assert.Equal(new[] { CDictionary.GetDictionaryEntry("SetupNotForDeviceText") }, m_lMessages);
+						MainFormTests.PumpUntil(() => false, 1000);
+						Assert.Equal(strState, File.ReadAllText(Device.StatePath));
+					}
+				});
+			}
+		}
+	}
+}
