@@ -165,11 +165,15 @@ namespace NBM_TS.Tests
 
 		#endregion
 
-		[Fact]
-		public void Setups550ReadRenamedSavedOpenedAndSentArriveInTheMeter()
+		/// <summary>V2.3.0 reads and writes a block per setup, V2.1.0 recalls each setup and reads and sets its values one by one</summary>
+		[Theory]
+		[InlineData("V2.3.0")]
+		[InlineData("V2.1.0")]
+		public void Setups550ReadRenamedSavedOpenedAndSentArriveInTheMeter(string Firmware)
 		{
 			using (MainFormTests.DeviceStandIn Device = new MainFormTests.DeviceStandIn())
 			{
+				File.WriteAllText(Device.StatePath, File.ReadAllText(Device.StatePath).Replace("\"V2.3.0\"", "\"" + Firmware + "\""));
 				CApplicationSettings.SelectedCOMPort = CSharedObjects.AutoScanString;
 				CApplicationSettings.LastSuccessfulCOMPort = Device.PortName;
 				MainFormTests.RunProgram(delegate(MainForm Form)
