@@ -97,9 +97,14 @@ namespace Jalvanor.NBM_TS
 		protected override void OnVisibleChanged(EventArgs e)
 		{
 			base.OnVisibleChanged(e);
+			// as Shown, from the dialog's message loop; Shown comes only the first time and the box is shown again
+			if (Visible && m_ExportImport != null)
+				BeginInvoke((MethodInvoker)RunExportImport);
+		}
+
+		private void RunExportImport()
+		{
 			ExportImportDelegate ExportImport = m_ExportImport;
-			if (!Visible || ExportImport == null)	// Shown comes only the first time: the box is shown again
-				return;
 			m_ExportImport = null;
 			Application.DoEvents();
 			try
