@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using Xunit;
 using Jalvanor.NBM_TS;
@@ -87,6 +88,70 @@ namespace NBM_TS.Tests
 				UserList.SetValue(null, SavedList);
 				CSharedObjects.UserStandards = aSavedUser;
 				Directory.Delete(strDir, true);
+			}
+		}
+			[Fact]
+		public void UserStandardLoadedAtStartAndSentArrivesInTheMeter()
+		{
+			string strSettings = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + "/JalvanorSafety/NBM-TS/Settings.xml";
+			byte[] abSettings = File.Exists(strSettings) ? File.ReadAllBytes(strSettings) : null;
+			string strDir = Path.Combine(Path.GetTempPath(), "nbm-stnds-" + Guid.NewGuid().ToString("N"));
+			Directory.CreateDirectory(strDir);
+			FieldInfo UserList = typeof(TaskViewStandardsBase).GetField("m_lUserStandards", BindingFlags.Static | BindingFlags.NonPublic);
+			string strSavedDir = CApplicationSettings.DirectoryStandards;
+			CStandardSRM Stnd = new CStandardSRM { StandardName = "USER Roof", EStopFrequency = 3e9, HStopFrequency = 1e9 };
+			Stnd.AddEFieldSegment(new CStandardSegment { Frequency = 1e5, Value = 28f, Steepness = 0f });
+			Stnd.AddEFieldSegment(new CStandardSegment { Frequency = 4e8, Value = 1.375f, Steepness = 0.5f });
+			Stnd.AddHFieldSegment(new CStandardSegment { Frequency = 1e6, Value = 5f, Steepness = 0f });
+			CStandardSet.SaveUserStandards(strDir, new[] { new CStandard(Stnd) });
+			try
+			{
+				if (abSettings != null)
+					File.Delete(strSettings);
+				UserList.SetValue(null, null);
+				CApplicationSettings.StartWithTVC = 10;
+				CApplicationSettings.DirectoryStandards = strDir;
+				using (MainFormTests.DeviceStandIn Device = new MainFormTests.DeviceStandIn())
+				{
+					CApplicationSettings.SelectedCOMPort = CSharedObjects.AutoScanString;
+					CApplicationSettings.LastSuccessfulCOMPort = Device.PortName;
+					MainFormTests.RunProgram(delegate(MainForm Form)
+					{
+						TaskViewContainerBase Config = MainFormTests.Container(Form, "Configuration");
+						bool fFinished = false;
+						MainFormInitialCmdsFinishedDelegate Finished = delegate { fFinished = true; };
+						CSharedObjects.MainFormInitialCmdsFinished += Finished;
+						((Button)MainFormTests.ToolBarItem(Config, "buttonItemConnect")).PerformClick();
+						bool fConnected = MainFormTests.PumpUntil(() => fFinished, 20000);
+						CSharedObjects.MainFormInitialCmdsFinished -= Finished;
+						Assert.True(fConnected, "not connected");
+						DevComponents.DotNetBar.TabControl Tabs = Config.Controls.OfType<DevComponents.DotNetBar.TabControl>().Single();
+						Tabs.SelectedTab = Tabs.Tabs.Cast<DevComponents.DotNetBar.TabItem>().Single(t => t.Text == "User Standards");
+						Control Device550 = Config.SelectedTaskView.Controls.Find("labelUserStndDeviceValue", true)[0];
+						Assert.True(MainFormTests.PumpUntil(() => Device550.Text == "USER 10 V per m", 20000), "user standard of the meter not read");
+
+						DataGridView List = (DataGridView)Config.SelectedTaskView.Controls.Find("dataGridViewStandards", true)[0];
+						Assert.Equal("USER Roof", List.Rows.Cast<DataGridViewRow>().Single().Cells[0].Value);
+						List.Rows[0].Selected = true;
+						Control Send = MainFormTests.ToolBarItem(Config, "buttonItemSendToDevice");
+						Assert.True(Send.Enabled, "send not enabled");
+						((Button)Send).PerformClick();
+						Assert.True(MainFormTests.PumpUntil(() => Device550.Text == "USER Roof", 20000), "not sent");
+						string strState = Regex.Replace(File.ReadAllText(Device.StatePath), @"\s", "");
+						Assert.Contains("\"user\":{\"name\":\"USERRoof\",\"e_start\":100000.0,\"e\":[[400000000.0,28.0,0.0],[3000000000.0,1.375,0.5]],\"h_start\":1000000.0,\"h\":[[1000000000.0,5.0,0.0]]}", strState);
+					});
+				}
+			}
+			finally
+			{
+				CApplicationSettings.DirectoryStandards = strSavedDir;
+				UserList.SetValue(null, null);
+				if (abSettings != null)
+					File.WriteAllBytes(strSettings, abSettings);
+				else if (File.Exists(strSettings))
+					File.Delete(strSettings);
+				Directory.Delete(strDir, true);
+				OKBox.MainForm = ThreeButtonBox.MainForm = YesNoBox.MainForm = null;
 			}
 		}
 	}
