@@ -301,14 +301,14 @@ namespace Jalvanor.NBM_TS
         }
 
         /// <summary>
-        /// Mono names A4 but gives it no paper kind, and leaves PrintableArea empty drawing each page
+        /// Mono names A4 but gives it no paper kind, and leaves PrintableArea empty (or as set for the paper before) drawing each page
         /// from the paper's corner: there the printable area is the whole paper (not rotated, as on Windows)
         /// </summary>
         static private void CompletePageSettingsOnMono(System.Drawing.Printing.PageSettings PageSettings)
         {
             if (PageSettings.PaperSize.Kind == System.Drawing.Printing.PaperKind.Custom && PageSettings.PaperSize.PaperName == "A4")
                 PageSettings.PaperSize.RawKind = (int)System.Drawing.Printing.PaperKind.A4;
-            if (PageSettings.PrintableArea.IsEmpty)
+            if (PageSettings.PrintableArea.Size != new System.Drawing.SizeF(PageSettings.PaperSize.Width, PageSettings.PaperSize.Height))
                 typeof(System.Drawing.Printing.PageSettings).GetField("printableArea", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
                     .SetValue(PageSettings, new System.Drawing.RectangleF(0, 0, PageSettings.PaperSize.Width, PageSettings.PaperSize.Height));
         }

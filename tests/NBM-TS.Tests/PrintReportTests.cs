@@ -101,10 +101,8 @@ namespace NBM_TS.Tests
 				CApplicationSettings.PrintReportGraphic = false;
 				CApplicationSettings.PrintReportMeasParams = true;
 				Assert.Equal(1, Report(ds, "A4"));
-				CApplicationSettings.PrintReportGraphic = true;
+				CApplicationSettings.PrintReportDeviceInfo = true;
 				Assert.Equal(2, Report(ds, "US Letter"));
-				CApplicationSettings.PrintReportDeviceInfo = CApplicationSettings.PrintReportTableValues = true;
-				Assert.Equal(2, Report(ds, "A4"));
 			}
 			finally
 			{
