@@ -218,7 +218,9 @@ namespace Jalvanor.NBM_TS
 			if (form == null)
 				return null;
 			Bitmap bmp = new Bitmap(form.Width, form.Height);
-			form.DrawToBitmap(bmp, new Rectangle(0, 0, form.Width, form.Height));
+			Rectangle r = Rectangle.Intersect(form.Bounds, Screen.FromControl(form).Bounds);	// X takes only what is on the screen
+			using (Graphics g = Graphics.FromImage(bmp))
+				g.CopyFromScreen(r.Location, new Point(r.X - form.Left, r.Y - form.Top), r.Size);	// Mono's DrawToBitmap draws the form without its controls
 			return bmp;
 		}
 
