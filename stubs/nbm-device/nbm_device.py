@@ -128,7 +128,7 @@ class Device:
                 self.next_sample += live.sample_period(self)
                 if self.next_sample < time.time() - 1:
                     self.next_sample = time.time()
-            if not data and not self.streaming:
+            if not data:
                 self.reload_if_edited()
 
 
