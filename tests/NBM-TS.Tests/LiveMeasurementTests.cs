@@ -63,7 +63,7 @@ namespace NBM_TS.Tests
 						Assert.True(PumpUntil(() => nFinished > 0, 20000), "not connected");
 						TaskViewContainerBase Meas = Container(Form, "Measurement");
 						MenuItem(Form, "Measurement").PerformClick();
-						Assert.True(PumpUntil(() => History(Meas).CountSubDataset >= 2, 15000), "no live values");
+						Assert.True(PumpUntil(() => History(Meas) != null && History(Meas).CountSubDataset >= 2, 15000), "no live values");
 						Check(Meas, Device);
 
 						MenuItem(Form, "Configuration").PerformClick();
