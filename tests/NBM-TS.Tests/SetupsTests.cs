@@ -19,8 +19,7 @@ namespace NBM_TS.Tests
 	[Collection("MainForm")]
 	public class SetupsTests : IDisposable
 	{
-		private readonly string m_strSettingsPath = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + "/JalvanorSafety/NBM-TS/Settings.xml";
-		private readonly byte[] m_abUserSettings;
+		private readonly MainFormTests m_SettingsKeeper = new MainFormTests();
 		private readonly string m_strFolder = Path.Combine(Path.GetTempPath(), "nbm-setups-" + Guid.NewGuid().ToString("N"));
 		private string m_strFile;
 		private string m_strName;
@@ -28,23 +27,13 @@ namespace NBM_TS.Tests
 
 		public SetupsTests()
 		{
-			if (File.Exists(m_strSettingsPath))
-			{
-				m_abUserSettings = File.ReadAllBytes(m_strSettingsPath);
-				File.Delete(m_strSettingsPath);
-			}
 			Directory.CreateDirectory(m_strFolder);
-			CApplicationSettings.StartWithTVC = 10;
 		}
 
 		public void Dispose()
 		{
-			if (m_abUserSettings != null)
-				File.WriteAllBytes(m_strSettingsPath, m_abUserSettings);
-			else if (File.Exists(m_strSettingsPath))
-				File.Delete(m_strSettingsPath);
+			m_SettingsKeeper.Dispose();
 			Directory.Delete(m_strFolder, true);
-			OKBox.MainForm = ThreeButtonBox.MainForm = YesNoBox.MainForm = null;
 		}
 
 		#region Helpers
