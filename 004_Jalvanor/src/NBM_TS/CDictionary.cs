@@ -244,8 +244,8 @@ namespace Jalvanor.NBM_TS
       DefaultDictionary.Add("buttonItemImageAddClipboard", "From Clipboard");
       DefaultDictionary.Add("buttonItemImageAddFile", "From File");
       DefaultDictionary.Add("DeleteImageQuestion", "Delete Image! Are you sure?");
-      DefaultDictionary.Add("MapService01", "Mapquest|http://www.mapquest.com/maps/map.adp?formtype=latlong&latlongtype=decimal&latitude=48.888888&longitude=9.222222&zoom=15");
-      DefaultDictionary.Add("MapService02", "Google Maps|http://maps.google.com/maps?q=48.888888+9.222222&z=15");
+      DefaultDictionary.Add("MapService01", "Mapquest|http://www.mapquest.com/maps/map.adp?formtype=latlong&latlongtype=decimal&latitude=$latdec$&longitude=$lngdec$&zoom=15");
+      DefaultDictionary.Add("MapService02", "Google Maps|http://maps.google.com/maps?q=$latdec$+$lngdec$&z=15");
 
       // General
       DefaultDictionary.Add("labelDSGeneralPara", "Parameters:");
