@@ -363,10 +363,10 @@ namespace Jalvanor.NBM_TS
 			SetTimerButtons(false, false);
 		}
 
-		/// <summary>start buttons and the parameters they use, stop button</summary>
+		/// <summary>start buttons (a recording needs an open database) and the parameters they use, stop button</summary>
 		private void SetTimerButtons(bool StartEnabled, bool StopEnabled)
 		{
-			buttonStartTimeControlled.Enabled = buttonStartImmediately.Enabled = StartEnabled;
+			buttonStartTimeControlled.Enabled = buttonStartImmediately.Enabled = StartEnabled && CSharedObjects.DatasetArchive.IsOpened;
 			labelStartDateValue.Enabled = labelStartTimeValue.Enabled = labelDurationValue.Enabled = comboboxInterval.Enabled = StartEnabled;
 			panelGeneralSettings.Enabled = panelGeneralSettingsActMeasurement.Enabled = !StopEnabled;
 			buttonStop.Enabled = StopEnabled;

@@ -652,7 +652,7 @@ namespace Jalvanor.NBM_TS
 				}
 				if (m_eHistoryButtonSaveState == teButtonSaveState.ENABLED)
 				{
-					buttonItemSaveToDB.Enabled = true;
+					buttonItemSaveToDB.Enabled = CSharedObjects.DatasetArchive.IsOpened;
 				}
 				else
 				{
@@ -681,7 +681,7 @@ namespace Jalvanor.NBM_TS
 				if (m_eHistoryButtonSaveState == teButtonSaveState.ENABLED || m_eHistoryButtonSaveState == teButtonSaveState.ENABLED_NO_NEW_DATA)
 				{	// wenn die Live-Messung unterbrochen wurde, es aber zu speichernde Daten gibt
 					m_eHistoryButtonSaveState = teButtonSaveState.ENABLED_NO_NEW_DATA;
-					buttonItemSaveToDB.Enabled = true;
+					buttonItemSaveToDB.Enabled = CSharedObjects.DatasetArchive.IsOpened;
 				}
 				else
 				{	// wenn die Live-Messung unterbrochen wurde, es aber keine zu speichernde Daten gibt
@@ -1511,6 +1511,7 @@ namespace Jalvanor.NBM_TS
 			if (m_nActTimerMeas>0)
 			{
                 TCS_CopyDataSetToHold();
+                CSharedObjects.DatasetArchive.OnDatasetArchiveModified();
 			}
             CSharedObjects.DatasetArchiveInUse = false;
 			CheckSelectedTaskView ();

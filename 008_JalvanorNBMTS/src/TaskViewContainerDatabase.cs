@@ -374,6 +374,20 @@ namespace Jalvanor.NBM_TS
 		#region Export, Delete
 
 		/// <summary>
+		/// archive indices of the ticked datasets (the zip export's selected datasets)
+		/// </summary>
+		public int[] SelectedDatasetIndices
+		{
+			get
+			{
+				System.Collections.Generic.List<int> lIndices = new System.Collections.Generic.List<int>();
+				for(int i = 0; i < m_DataTableIndex.Rows.Count; i++)
+					if((bool)m_DataTableIndex.Rows[i]["Selected"])
+						lIndices.Add(i);
+				return lIndices.ToArray();
+			}
+		}
+		/// <summary>
 		/// get next selected dataset to export after an index reset,
 		/// if no dataset is selected, the displayed one
 		/// </summary>

@@ -1236,8 +1236,9 @@ namespace Jalvanor.NBM_TS
 			this.dataGridViewStandards.Anchor = ((System.Windows.Forms.AnchorStyles)(((System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Bottom) 
             | System.Windows.Forms.AnchorStyles.Left)));
 			this.dataGridViewStandards.BackgroundColor = System.Drawing.Color.White;
-			this.dataGridViewStandards.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize;
-			this.dataGridViewStandards.ColumnHeadersVisible = false;
+			// a header row of a few pixels instead of none: Mono's grid paints no text in the first row without one
+			this.dataGridViewStandards.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.DisableResizing;
+			this.dataGridViewStandards.ColumnHeadersHeight = 4;
 			this.dataGridViewStandards.Columns.AddRange(new System.Windows.Forms.DataGridViewColumn[] {
             this.ColumnStandards01});
 			dataGridViewCellStyle5.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft;

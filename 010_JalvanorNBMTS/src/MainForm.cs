@@ -211,6 +211,7 @@ namespace Jalvanor.NBM_TS
 				return;
 			}
 			string strOldPath = CApplicationSettings.OpenedDatasetArchivePath;
+			bool fWasOpened = CSharedObjects.DatasetArchive.IsOpened;
 			CApplicationSettings.OpenedDatasetArchivePath = Path;
 			try
 			{
@@ -237,6 +238,9 @@ namespace Jalvanor.NBM_TS
 				Trace.Flush( );
 				OKBox.ShowDialog( CDictionary.GetDictionaryEntry( "FileNotValidText" ), CDictionary.GetDictionaryEntry( "MainFormTitle" ), OKBox.teIcon.ERROR );
 			}
+			// the archive closes the open database before it checks the new file: that one is opened again
+			if ( fWasOpened && !CSharedObjects.DatasetArchive.IsOpened )
+				CSharedObjects.DatasetArchive.OpenArchive( strOldPath );
 		}
 
 		#endregion
@@ -308,7 +312,7 @@ namespace Jalvanor.NBM_TS
 		}
 
 		/// <summary>
-		/// each start argument goes to the task views until one takes it; its container is selected
+		/// each start argument goes to the task views until one takes it; its container and view are selected
 		/// </summary>
 		private void ProcessStartArgs( )
 		{
@@ -318,18 +322,19 @@ namespace Jalvanor.NBM_TS
 			{
 				foreach ( TaskViewContainerBase Container in m_lContainers )
 				{
-					bool fTaken = false;
+					TaskViewBase Taker = null;
 					foreach ( TaskViewBase TaskView in Container.TaskViews )
 					{
 						if ( TaskView.ProcessStartArg( strArg ) )
 						{
-							fTaken = true;
+							Taker = TaskView;
 							break;
 						}
 					}
-					if ( fTaken )
+					if ( Taker != null )
 					{
 						SelectContainer( Container );
+						Container.SelectedTaskView = Taker;
 						break;
 					}
 				}
@@ -489,6 +494,15 @@ namespace Jalvanor.NBM_TS
 				m_SplashScreen.Close( );
 				m_SplashScreen = null;
 			}
+
+			// no database open (none remembered, or it can't be opened): a new one (Yes) or an existing one (No)
+			if ( !CSharedObjects.DatasetArchive.IsOpened )
+			{
+				if ( YesNoBox.ShowDialog( CDictionary.GetDictionaryEntry( "YouMustHaveDatabase" ), CDictionary.GetDictionaryEntry( "MainFormTitle" ) ) == DialogResult.Yes )
+					buttonItemFileNew_Click( this, EventArgs.Empty );
+				else
+					buttonItemFileOpen_Click( this, EventArgs.Empty );
+			}
 		}
 
 		protected override void OnFormClosing( FormClosingEventArgs e )
@@ -574,7 +588,8 @@ namespace Jalvanor.NBM_TS
 
 		private void buttonItemFileZipExport_Click( object sender, EventArgs e )
 		{
-			Wizard.ShowWizard( CDictionary.GetDictionaryEntry( "WizardZipExportTitle" ), new WSZipExportComplSel( ), null );
+			TaskViewContainerDatabase Database = m_lContainers.Find( delegate( TaskViewContainerBase c ) { return c is TaskViewContainerDatabase; } ) as TaskViewContainerDatabase;
+			Wizard.ShowWizard( CDictionary.GetDictionaryEntry( "WizardZipExportTitle" ), new WSZipExportComplSel( ), new object[] { Database.SelectedDatasetIndices } );
 		}
 
 		private void buttonItemFileZipImport_Click( object sender, EventArgs e )

@@ -142,12 +142,13 @@ def dataset_bytes(dev, ds):
                 w.f32(v)
             w.s("NO")
     elif kind == "SPA":
-        w.i32(5)
+        rate = 5
+        w.i32(rate)
         w.s(ds["mode"])
         for k in range(ds["count"]):
             w.gps(gps, k)
             w.f32(field(k * ds["interval_s"]) * (1 + 0.4 * math.sin(k)))
-            w.i32(k * ds["interval_s"])
+            w.i32(k * ds["interval_s"] * rate)  # storing time in samples
     return bytes(w.data)
 
 

@@ -329,14 +329,17 @@ namespace NBM_TS.Tests
 		}
 
 		[Fact]
-		public void ZipExportThenImportIntoAnotherDatabaseBringsTheDatasetsBackAndSkipsDuplicates()
+		public void ZipExportOfTheTickedDatasetsThenImportIntoAnotherDatabaseBringsThemBackAndSkipsDuplicates()
 		{
 			Ui(delegate
 			{
 				OpenThreeDatasets();
+				Mark(1, true);
+				Mark(2, true);
 				string strZip = Path.Combine(m_strDir, "Survey.zip");
-				WithDialogs(delegate { Wizard.ShowWizard(CDictionary.GetDictionaryEntry("WizardZipExportTitle"), new WSZipExportComplSel(), null); },
-					f => { Assert.True(Find<RadioButton>(f, "radioButtonWSZipExportArchive").Checked); Click(f, "buttonWizardNext"); },
+				// as the main window's File > Export Database (zip) starts it
+				WithDialogs(delegate { Wizard.ShowWizard(CDictionary.GetDictionaryEntry("WizardZipExportTitle"), new WSZipExportComplSel(), new object[] { s_Tvc.SelectedDatasetIndices }); },
+					f => { Assert.True(Find<RadioButton>(f, "radioButtonWSZipExportDatasets").Checked); Click(f, "buttonWizardNext"); },
 					f => { Find<TextBox>(f, "textBoxFile").Text = strZip; Click(f, "buttonWizardNext"); },
 					f => { Assert.True(Find<Label>(f, "labelWSZipExportFinished").Visible); Click(f, "buttonWizardNext"); });
 				Assert.True(File.Exists(strZip));
@@ -347,12 +350,11 @@ namespace NBM_TS.Tests
 					f => { Find<RadioButton>(f, "radioButtonWSZipImportComplete").Checked = true; Click(f, "buttonWizardNext"); },
 					f =>
 					{
-						Assert.Equal("2 datasets successfully imported.\n1 already existing datasets were not imported.", Find<Label>(f, "labelWSZipImportFinished").Text);
+						Assert.Equal("1 datasets successfully imported.\n1 already existing datasets were not imported.", Find<Label>(f, "labelWSZipImportFinished").Text);
 						Click(f, "buttonWizardNext");
 					});
-				Assert.Equal(3, CSharedObjects.DatasetArchive.CountOfDatasets);
-				Assert.Equal(new[] { "S-00142", "S-00142", "B-00999" }, IndexColumn("ColumnIndexSN"));
-				Assert.Equal(new[] { 11, 10, 9 }, Enumerable.Range(0, 3).Select(i => CSharedObjects.DatasetArchive.GetDataset(i).DatasetHeader.StoringDateTime.Hour));
+				Assert.Equal(new[] { "S-00142", "B-00999" }, IndexColumn("ColumnIndexSN"));
+				Assert.Equal(new[] { 11, 9 }, Enumerable.Range(0, 2).Select(i => CSharedObjects.DatasetArchive.GetDataset(i).DatasetHeader.StoringDateTime.Hour));
 			});
 		}
 

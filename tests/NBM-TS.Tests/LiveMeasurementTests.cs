@@ -82,13 +82,6 @@ namespace NBM_TS.Tests
 			((Button)Button).PerformClick();
 		}
 
-		private void OpenNewArchive()
-		{
-			string strPath = Path.Combine(m_strFolder, "live.nbd");
-			CApplicationSettings.OpenedDatasetArchivePath = strPath;
-			CSharedObjects.DatasetArchive.CreateArchive(strPath);
-		}
-
 		[Fact]
 		public void ActivatingStreamsFieldValuesIntoHistoryWithGpsAndLeavingStopsThem()
 		{
@@ -101,6 +94,12 @@ namespace NBM_TS.Tests
 				// the meter sends squared field strengths, the unit of the history says so
 				Assert.Equal(teNBM.UNIT_schwachfeld_Vm, History.DatasetHeader.Unit);
 				Assert.All(History.SubDatasets.Cast<CSubDatasetHST>().Skip(1), s => Assert.InRange(Math.Sqrt(s.RssAvg), 4.8, 5.2));
+
+				// no database open (the start's prompt answered No, Open cancelled): nothing can be stored
+				Assert.False(ToolBarItem(Meas, "buttonItemSaveToDB").Enabled);
+				DevComponents.DotNetBar.TabControl Tabs = Meas.Controls.OfType<DevComponents.DotNetBar.TabControl>().Single();
+				Tabs.SelectedTab = Tabs.Tabs.Cast<DevComponents.DotNetBar.TabItem>().Single(t => t.Text == "Timer");
+				Assert.False(Meas.DockWindowMeasParamsContent.Controls.Find("buttonStartImmediately", true)[0].Enabled);
 			});
 		}
 
@@ -133,11 +132,11 @@ namespace NBM_TS.Tests
 		}
 
 		[Fact]
-		public void SaveWritesTheHistoryIntoTheOpenDatabase()
+		public void SaveWritesTheHistoryIntoTheDatabaseCreatedAtStart()
 		{
+			DatabaseAtStart = Path.Combine(m_strFolder, "live.nbd");
 			RunMeasurement(delegate(TaskViewContainerBase Meas, DeviceStandIn Device)
 			{
-				OpenNewArchive();
 				ClickToolBar(Meas, "buttonItemSaveToDB");
 				Assert.Equal(1, CSharedObjects.DatasetArchive.CountOfDatasets);
 				CDataset Saved = CSharedObjects.DatasetArchive.GetDataset(0);
@@ -153,9 +152,9 @@ namespace NBM_TS.Tests
 		{
 			CApplicationSettings.LiveMeasTimerInterval = 1;
 			CApplicationSettings.LiveMeasTimerDuration = 60;
+			DatabaseAtStart = Path.Combine(m_strFolder, "live.nbd");
 			RunMeasurement(delegate(TaskViewContainerBase Meas, DeviceStandIn Device)
 			{
-				OpenNewArchive();
 				DevComponents.DotNetBar.TabControl Tabs = Meas.Controls.OfType<DevComponents.DotNetBar.TabControl>().Single();
 				Tabs.SelectedTab = Tabs.Tabs.Cast<DevComponents.DotNetBar.TabItem>().Single(t => t.Text == "Timer");
 				UserControl Params = Meas.DockWindowMeasParamsContent;
@@ -166,6 +165,9 @@ namespace NBM_TS.Tests
 				CDataset Timer = CSharedObjects.DatasetArchive.GetDataset(0);
 				Assert.Equal(teNBM.T1, Timer.DatasetHeader.DatasetFineType);
 				Assert.All(Timer.SubDatasets.Cast<CSubDatasetT1>(), s => Assert.InRange(Math.Sqrt(s.RssAvg), 4.8, 5.2));
+				// the Database container's index shows every recorded value
+				DataGridView Index = (DataGridView)Container((MainForm)Meas.FindForm(), "Database").DockWindowIndexContent.Controls.Find("dataGridViewIndex", true)[0];
+				Assert.Equal(Timer.CountSubDataset, Convert.ToInt32(Index.Rows[0].Cells["ColumnIndexSub"].Value));
 				string strPath = CApplicationSettings.OpenedDatasetArchivePath;
 				CSharedObjects.DatasetArchive.CloseArchive();
 				CSharedObjects.DatasetArchive.OpenArchive(strPath);

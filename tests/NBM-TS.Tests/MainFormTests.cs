@@ -51,6 +51,9 @@ namespace NBM_TS.Tests
 
 		#region Helpers
 
+		/// <summary>the database that the start's prompt (no database open) creates with Yes; null: No, and Open cancelled</summary>
+		internal static string DatabaseAtStart;
+
 		/// <summary>
 		/// starts the program as ProgramStart does (on a GUI thread of its own) and runs Check on the
 		/// shown main window; the window is closed afterwards (if Check hasn't). An error box of the
@@ -60,6 +63,10 @@ namespace NBM_TS.Tests
 		{
 			ExceptionDispatchInfo Failure = null;
 			string strSplash = null;
+			bool fStarted = false;
+			BindingFlags Private = BindingFlags.Instance | BindingFlags.NonPublic;
+			Func<MainForm, FileDialog[]> Dialogs = m => new[] { "saveFileDialogDatabase", "openFileDialogDatabase" }.Select(n => (FileDialog)typeof(MainForm).GetField(n, Private).GetValue(m)).ToArray();
+			Func<FileDialog, Form> FormOf = d => (Form)typeof(FileDialog).GetField("form", Private).GetValue(d);
 			Thread Gui = new Thread(delegate()
 			{
 				System.Windows.Forms.Timer Watchdog = new System.Windows.Forms.Timer { Interval = 100 };
@@ -70,14 +77,35 @@ namespace NBM_TS.Tests
 						Failure = Failure ?? ExceptionDispatchInfo.Capture(new Exception("error box: " + Box.Text));
 						Box.Close();
 					}
+					MainForm Main = Application.OpenForms.OfType<MainForm>().FirstOrDefault();
+					if (fStarted || Main == null)
+						return;
+					// the start's prompt and file dialog are answered by a message of their loop, which then ends (Mono runs
+					// all due timers at once: Start must not see the main window between an answer and the end of its loop)
+					foreach (YesNoBox Box in Application.OpenForms.OfType<YesNoBox>().Where(b => b.Visible).ToArray())
+						Main.BeginInvoke((Action)delegate { Box.DialogResult = DatabaseAtStart != null ? DialogResult.Yes : DialogResult.No; });
+					foreach (FileDialog Dialog in Dialogs(Main).Where(d => FormOf(d).Visible))
+						Main.BeginInvoke((Action)delegate
+						{
+							if (!FormOf(Dialog).Visible)
+								return;
+							if (DatabaseAtStart == null)
+								FormOf(Dialog).DialogResult = DialogResult.Cancel;
+							else
+							{
+								((ComboBox)typeof(FileDialog).GetField("fileNameComboBox", Private).GetValue(Dialog)).Text = DatabaseAtStart;
+								((Button)typeof(FileDialog).GetField("openSaveButton", Private).GetValue(Dialog)).PerformClick();
+							}
+						});
 				};
 				System.Windows.Forms.Timer Start = new System.Windows.Forms.Timer { Interval = 100 };
 				Start.Tick += delegate
 				{
 					MainForm Form = Application.OpenForms.OfType<MainForm>().FirstOrDefault();
-					if (Form == null || !Form.Visible || Failure != null)
+					if (Form == null || !Form.Visible || Failure != null || Application.OpenForms.Cast<Form>().Any(f => f != Form && f.Visible) || Dialogs(Form).Any(d => FormOf(d).Visible))
 						return;
 					Start.Stop();
+					fStarted = true;
 					try { Check(Form); }
 					catch (Exception e) { Failure = Failure ?? ExceptionDispatchInfo.Capture(e); }
 					if (!Form.IsDisposed)
@@ -96,6 +124,7 @@ namespace NBM_TS.Tests
 			Gui.SetApartmentState(ApartmentState.STA);
 			Gui.Start();
 			bool fEnded = Gui.Join(60000);
+			DatabaseAtStart = null;
 			if (Failure != null)
 				Failure.Throw();
 			Assert.True(fEnded, "the program did not end");

@@ -270,7 +270,10 @@ namespace NBM_TS.Tests
 						TaskViewSetups.teSetupsDisplayState ReadOut = TaskViewSetups.teSetupsDisplayState.READ_OUT_SETUP;
 						Assert.True(MainFormTests.PumpUntil(() => Find<Setups550Control>(View).SetupsDisplayState == ReadOut || Find<Setups520Control>(View).SetupsDisplayState == ReadOut, 20000), "not read");
 						string strState = File.ReadAllText(Device.StatePath);
+						TaskViewContainerBase Config = MainFormTests.Container(Form, "Configuration");
+						Config.SelectedTaskView = Config.TaskViews[0];
 						OpenAsStartArgument(Form, strFile);
+						Assert.Same(View, Config.SelectedTaskView);
 						ClickToolBar(Form, "buttonItemSendToDevice");
 						Assert.True(MainFormTests.PumpUntil(() => m_lMessages.Count > 0, 5000), "no message");
 						Assert.Equal(new[] { CDictionary.GetDictionaryEntry("SetupNotForDeviceText") }, m_lMessages);

@@ -99,10 +99,16 @@ namespace Jalvanor.NBM_TS
 
 		#region Task views
 
-		/// <summary>the task view of the selected tab</summary>
+		/// <summary>the task view of the selected tab; setting it selects the view's tab</summary>
 		public TaskViewBase SelectedTaskView
 		{
 			get { return this.tabControlTaskViews.SelectedTab == null ? null : this.tabControlTaskViews.SelectedTab.Tag as TaskViewBase; }
+			set
+			{
+				foreach (TabItem tab in this.tabControlTaskViews.Tabs)
+					if (tab.Tag == value)
+						this.tabControlTaskViews.SelectedTab = tab;
+			}
 		}
 
 		/// <summary>the task views of all tabs</summary>
