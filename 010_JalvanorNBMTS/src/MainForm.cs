@@ -68,11 +68,25 @@ namespace Jalvanor.NBM_TS
 
 			LoadSettings( );
 
-			// texts: the language the settings name (a change applies after restart)
+			// texts: the language the settings name (a change applies after restart); besides the
+			// fallback each <language>.lng beside the exe is one, lines of key TAB text (UTF-8)
 			CDictionary.CreateDefaultDictionary( );
 			CDictionary.VariableDictionary = new Dictionary<string, string>( );
+			List<string> lLanguages = new List<string>( ) { CSharedObjects.FallBackLanguage };
+			foreach ( string strFile in Directory.GetFiles( AppDomain.CurrentDomain.BaseDirectory, "*.lng" ) )
+				lLanguages.Add( Path.GetFileNameWithoutExtension( strFile ) );
+			CSharedObjects.AvailableLanguages = lLanguages.ToArray( );
 			if ( Array.IndexOf( CSharedObjects.AvailableLanguages, CApplicationSettings.Language ) < 0 )
 				CApplicationSettings.Language = CSharedObjects.FallBackLanguage;
+			else if ( CApplicationSettings.Language != CSharedObjects.FallBackLanguage )
+			{
+				foreach ( string strLine in File.ReadAllLines( Path.Combine( AppDomain.CurrentDomain.BaseDirectory, CApplicationSettings.Language + ".lng" ), System.Text.Encoding.UTF8 ) )
+				{
+					string[] astrEntry = strLine.Split( new char[] { '\t' }, 2 );
+					if ( astrEntry.Length == 2 )
+						CDictionary.VariableDictionary[astrEntry[0]] = astrEntry[1];
+				}
+			}
 
 			InitializeComponent( );
 			InitializeDockWindows( );

@@ -350,5 +350,50 @@ namespace NBM_TS.Tests
 			Assert.False(fDataloggerOn);
 			Assert.Matches("\"Datalogger\",\\s*\"on\": false", strStateAfter);
 		}
+
+		[Fact]
+		public void ChosenLanguageShowsAfterRestartAndEnglishComesBack()
+		{
+			// Extras > Language: choose, answer the restart message, exit; returns the message and the languages listed
+			Func<MainForm, string, string> Choose = (Form, Language) =>
+			{
+				string strMessage = null;
+				MainFormTests.MenuItem(Form, CDictionary.GetDictionaryEntry("TVCExtrasCaption")).PerformClick();
+				ComboBox Combo = (ComboBox)MainFormTests.ToolBarItem(MainFormTests.Container(Form, CDictionary.GetDictionaryEntry("TVCExtrasCaption")), "comboBoxItemLang");
+				using (Timer Answer = new Timer { Interval = 100 })
+				{
+					Answer.Tick += delegate
+					{
+						foreach (OKBox Box in Application.OpenForms.OfType<OKBox>().Where(b => b.Visible).ToArray())
+						{
+							strMessage = Box.Controls.Find("labelText", true)[0].Text.Trim();
+							Box.DialogResult = DialogResult.OK;
+						}
+					};
+					Answer.Start();
+					Combo.SelectedItem = Language;
+					PumpUntil(() => CApplicationSettings.Language == Language, 5000);
+				}
+				((ToolStripMenuItem)Form.MainMenuStrip.Items[0]).DropDownItems["buttonItemFileExit"].PerformClick();
+				return string.Join("|", Combo.Items.Cast<string>()) + ": " + strMessage;
+			};
+			string strFirst = null, strSecond = null;
+			string[] astrGerman = null, astrEnglish = null;
+			using (new MainFormTests())
+			{
+				MainFormTests.RunProgram(Form => strFirst = Choose(Form, "Deutsch"));
+				MainFormTests.RunProgram(Form =>
+				{
+					astrGerman = Form.MainMenuStrip.Items.Cast<ToolStripItem>().Select(i => i.Text).ToArray();
+					strSecond = Choose(Form, "English");
+				});
+				MainFormTests.RunProgram(Form => astrEnglish = Form.MainMenuStrip.Items.Cast<ToolStripItem>().Select(i => i.Text).ToArray());
+			}
+
+			Assert.Equal("English|Deutsch: Selected language available after program restart.", strFirst);
+			Assert.Equal(new[] { "&Datei", "Konfiguration", "Gerätespeicher", "Messung", "Datenbank", "Extras" }, astrGerman);
+			Assert.Equal("English|Deutsch: Die gewählte Sprache ist nach einem Neustart des Programms verfügbar.", strSecond);
+			Assert.Equal(new[] { "&File", "Configuration", "Device Memory", "Measurement", "Database", "Extras" }, astrEnglish);
+		}
 	}
 }
