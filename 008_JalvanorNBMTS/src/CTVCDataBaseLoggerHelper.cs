@@ -366,6 +366,18 @@ namespace Jalvanor.NBM_TS
         {
             bool fPageEmpty = true;
 
+            System.Drawing.Printing.PrintPageEventArgs ePrinter = e;
+            System.Drawing.Bitmap bmpPage = null;
+
+            if (!m_PDReport.PrintController.IsPreview && Type.GetType("Mono.Runtime") != null)   // Mono's printer places text in points, lines and images in 1/100 inch: the page is drawn as in the preview into an image at the printer's resolution
+            {
+                float fScale = Math.Min(e.PageSettings.PrinterResolution.X, 300) / 100F;
+                bmpPage = new System.Drawing.Bitmap((int)(e.PageBounds.Width * fScale), (int)(e.PageBounds.Height * fScale));
+                e = new System.Drawing.Printing.PrintPageEventArgs(System.Drawing.Graphics.FromImage(bmpPage), e.MarginBounds, e.PageBounds, e.PageSettings);
+                e.Graphics.Clear(System.Drawing.Color.White);
+                e.Graphics.ScaleTransform(fScale, fScale);
+            }
+
             float fTop = e.PageSettings.Margins.Top;
 
             for (int i = 0; i < m_aPrintReportItems.Length; i++)
@@ -381,6 +393,14 @@ namespace Jalvanor.NBM_TS
                         m_afHasReportItemMoreToPrint[i] = false;
                     }
                 }
+            }
+
+            if (bmpPage != null)
+            {
+                e.Graphics.Dispose();
+                e = ePrinter;
+                e.Graphics.DrawImage(bmpPage, e.PageBounds);
+                bmpPage.Dispose();
             }
 
             e.HasMorePages = false;

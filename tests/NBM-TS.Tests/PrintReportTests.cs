@@ -1,6 +1,9 @@
 using System;
 using System.Collections.Generic;
+using System.Diagnostics;
+using System.Drawing;
 using System.Drawing.Printing;
+using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
@@ -13,8 +16,8 @@ namespace NBM_TS.Tests
 {
 	/// <summary>
 	/// The report of CTVCDataBaseLoggerHelper.PrintReport rendered into pages in memory (a PreviewPrintController
-	/// in its document: nothing is printed). Mono's page settings need an installed printer queue
-	/// (tools/setup-pdf-printer.sh); no job reaches it.
+	/// in its document: nothing is printed) or printed by Mono into a PostScript file. Mono's page settings need an installed
+	/// printer queue (tools/setup-pdf-printer.sh); only the printed report reaches it (Mono sends the file as a job too).
 	/// </summary>
 	public class PrintReportTests
 	{
@@ -41,14 +44,14 @@ namespace NBM_TS.Tests
 			return ds;
 		}
 
-		/// <summary>prints the report of the dataset with the paper; returns the page count or the message the program showed</summary>
-		private static object Report(CDataset Dataset, string Paper)
+		/// <summary>prints the report of the dataset with the paper (into the pages in memory unless another controller is given); returns the page count or the message the program showed</summary>
+		private static object Report(CDataset Dataset, string Paper, PrintController Pages = null)
 		{
 			PageSettings Page = CSharedObjects.PrinterSettings.DefaultPageSettings;
 			PaperSize Saved = Page.PaperSize;
 			Page.PaperSize = CSharedObjects.PrinterSettings.PaperSizes.Cast<PaperSize>().First(p => p.PaperName == Paper);
 			FieldInfo Doc = typeof(CTVCDataBaseLoggerHelper).GetField("m_PDReport", BindingFlags.NonPublic | BindingFlags.Static);
-			PreviewPrintController Pages = new PreviewPrintController();
+			Pages = Pages ?? new PreviewPrintController();
 			if (Doc.GetValue(null) != null)
 				((PrintDocument)Doc.GetValue(null)).PrintController = Pages;
 			string strMessage = null;
@@ -79,7 +82,17 @@ namespace NBM_TS.Tests
 			if (strMessage != null)
 				return strMessage;
 			Assert.NotNull(Doc.GetValue(null));
-			return Pages.GetPreviewPageInfo().Length;
+			return Pages.IsPreview ? ((PreviewPrintController)Pages).GetPreviewPageInfo().Length : 0;
+		}
+
+		/// <summary>mean difference of the pages' brightness in blocks of 10 x 10 pixels (0: same ink in each block, 1: black against white)</summary>
+		private static double Difference(Bitmap a, Bitmap b)
+		{
+			double[,] adBlocks = new double[a.Width / 10 + 1, a.Height / 10 + 1];
+			for (int x = 0; x < Math.Min(a.Width, b.Width); x++)
+				for (int y = 0; y < Math.Min(a.Height, b.Height); y++)
+					adBlocks[x / 10, y / 10] += a.GetPixel(x, y).GetBrightness() - b.GetPixel(x, y).GetBrightness();
+			return adBlocks.Cast<double>().Sum(d => Math.Abs(d)) / adBlocks.Length / 100;
 		}
 
 		[Fact]
@@ -102,10 +115,22 @@ namespace NBM_TS.Tests
 				CApplicationSettings.PrintReportMeasParams = true;
 				Assert.Equal(1, Report(ds, "A4"));
 				CApplicationSettings.PrintReportDeviceInfo = true;
-				Assert.Equal(2, Report(ds, "US Letter"));
+				PreviewPrintController Preview = new PreviewPrintController();
+				Assert.Equal(2, Report(ds, "US Letter", Preview));
+				// printed by Mono, the first page holds its text where the preview has it (on the paper, by the table's lines)
+				string strFile = Path.Combine(Path.GetTempPath(), "nbm-report-" + Guid.NewGuid().ToString("N"));
+				CSharedObjects.PrinterSettings.PrintToFile = true;
+				CSharedObjects.PrinterSettings.PrintFileName = strFile + ".ps";
+				Assert.Equal(0, Report(ds, "US Letter", new StandardPrintController()));
+				Process.Start("gs", "-q -sDEVICE=pnggray -r100 -dLastPage=1 -o " + strFile + ".png " + strFile + ".ps").WaitForExit();
+				using (Bitmap Printed = new Bitmap(strFile + ".png"))
+					Assert.InRange(Difference((Bitmap)Preview.GetPreviewPageInfo()[0].Image, Printed), 0, 0.005);
+				File.Delete(strFile + ".ps");
+				File.Delete(strFile + ".png");
 			}
 			finally
 			{
+				CSharedObjects.PrinterSettings.PrintToFile = false;
 				CApplicationSettings.PrintReportDeviceInfo = fInfo; CApplicationSettings.PrintReportTableValues = fValues;
 				CApplicationSettings.PrintReportGraphic = fChart; CApplicationSettings.PrintReportMeasParams = fGeneral;
 				CApplicationSettings.PrintReportCalDueDate = fCal; CApplicationSettings.PrintReportLocation = fLoc;

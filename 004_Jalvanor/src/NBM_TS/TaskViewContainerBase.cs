@@ -192,6 +192,7 @@ namespace Jalvanor.NBM_TS
 			PrintDocument doc = new PrintDocument();
 			if (CSharedObjects.PrinterSettings != null)
 				doc.PrinterSettings = CSharedObjects.PrinterSettings;
+			doc.DefaultPageSettings = doc.PrinterSettings.DefaultPageSettings;	// Mono's pages don't follow the given printer settings
 			doc.DocumentName = CDictionary.GetDictionaryEntry("MainFormTitle");
 			doc.PrintPage += new PrintPageEventHandler(this.ScreenShot_PrintPage);
 			try
