@@ -1236,7 +1236,7 @@ namespace Jalvanor.NBM_TS
 			this.dataGridViewStandards.Anchor = ((System.Windows.Forms.AnchorStyles)(((System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Bottom) 
             | System.Windows.Forms.AnchorStyles.Left)));
 			this.dataGridViewStandards.BackgroundColor = System.Drawing.Color.White;
-			// a header row of a few pixels instead of none: Mono's grid paints no text in the first row without one
+			// a header row of a few pixels instead of none: without one Mono's grid leaves this list's first row blank
 			this.dataGridViewStandards.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.DisableResizing;
 			this.dataGridViewStandards.ColumnHeadersHeight = 4;
 			this.dataGridViewStandards.Columns.AddRange(new System.Windows.Forms.DataGridViewColumn[] {
