@@ -43,6 +43,7 @@ Friend Class CExcelValues
         CSharedObjects.TriadValueToString = AddressOf CSharedObjects.TriadValueExportToString
         CSharedObjects.PercentValueToString = AddressOf CSharedObjects.PercentValueExportToString
         CSharedObjects.FreqToVariableTriadStringEHP = AddressOf CSharedObjects.FreqToVariableTriadStringExportEHP
+        Try
 
         ' A fine type with no matching Case writes nothing, but the formatting state below is
         ' still restored.
@@ -90,11 +91,13 @@ Friend Class CExcelValues
             Case teNBM.DCT_FFT
                 OpenDatasetDCT(Dataset, objSheet, CurrRow)
         End Select
+        Finally
         'reset the delegate functions
         CSharedObjects.NumberFormatInfo = nfi
         CSharedObjects.TriadValueToString = oldTriadValueToString
         CSharedObjects.PercentValueToString = oldPercentValueToString
         CSharedObjects.FreqToVariableTriadStringEHP = oldFreqToVariableTriadStringEHP
+        End Try
 
     End Sub
 
