@@ -266,10 +266,12 @@ Public Class CWord
         Dim bmpLogo As New Bitmap(10, 10)
         If CApplicationSettings.PathReportLogo = "Default Logo (Jalvanor Logo)" Then
             imgJalvanorLogo = JalvanorLogo
+            bmpLogo.Dispose()
             bmpLogo = New Bitmap(imgJalvanorLogo)
         ElseIf CApplicationSettings.PathReportLogo = "No Logo" Then
             frame = True
         Else
+            bmpLogo.Dispose()
             Try
                 bmpLogo = New Bitmap(CApplicationSettings.PathReportLogo)
             Catch ex As Exception
@@ -283,12 +285,18 @@ Public Class CWord
         Try
             If frame = False Then
                 Dim imgReportLogo As Image = bmpLogo
-                AutoSizeImage(bmpLogo, wdMaxBitmapResolution, wdMaxBitmapWidth, wdMaxBitmapHeight, imgReportLogo)
-                imgReportLogo.Save(m_strTempPicturePath, ImageFormat.Bmp)
+                Try
+                    AutoSizeImage(bmpLogo, wdMaxBitmapResolution, wdMaxBitmapWidth, wdMaxBitmapHeight, imgReportLogo)
+                    imgReportLogo.Save(m_strTempPicturePath, ImageFormat.Bmp)
+                Finally
+                    If imgReportLogo IsNot bmpLogo Then imgReportLogo.Dispose()
+                End Try
 
                 bPicInserted = True
             End If
         Catch
+        Finally
+            bmpLogo.Dispose()
         End Try
 
         If bPicInserted Then
