@@ -49,10 +49,11 @@ namespace Jalvanor.NBM_TS
 			PrintReportSectionHeader(CDictionary.GetDictionaryEntry("TVChartReportCaption"), e, ref y);
 
 			// Grafik auf Basis des Datasets erzeugen
-			Bitmap ChartBmp = CChartToBitmap.ExportDataset(Dataset);
-
+			using (Bitmap ChartBmp = CChartToBitmap.ExportDataset(Dataset))
+			{
 			// Grafik ausdrucken
 			e.Graphics.DrawImage(ChartBmp, e.PageSettings.Margins.Left, y, ChartBmp.Width * 100f / ChartBmp.HorizontalResolution, ChartBmp.Height * 100f / ChartBmp.VerticalResolution);	// Mono ignores the bitmap's resolution
+			}
 
 			y += mmTo1_100inch(120);
 			IsNewPage = false;

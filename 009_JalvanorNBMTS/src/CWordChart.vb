@@ -66,7 +66,7 @@ Friend Class CWordChart
             '-----------------------------------------------------
             '   Grafik als Bitmap exportieren
             '-----------------------------------------------------
-            Dim objChartMap As Bitmap = CChartToBitmap.ExportDataset(Dataset)
+            Using objChartMap As Bitmap = CChartToBitmap.ExportDataset(Dataset)
 
             '-----------------------------------------------------
             '   Grafik mit Header in das Dokument einfügen
@@ -107,6 +107,7 @@ Friend Class CWordChart
                     .InsertParagraphAfter()
                 End With
             End If
+            End Using
         End If
     End Sub
 End Class
