@@ -41,6 +41,7 @@ Friend Class CWordPictures
                         SectionHeader(objApp, objDoc, x, True, False)
                         bFirstPicture = False
                     End If
+                    bPictureSaveOK = False
                     Try
                         ' Every picture reuses the same temp path, which works because each file
                         ' is inserted before the next save overwrites it.
