@@ -237,6 +237,9 @@ namespace Jalvanor.NBM_TS {
         //*********************************************************************
         private void buttonPrinterProperties_Click(object sender, EventArgs e) {
             // take printer according to comboboxPrinters.SelectedValue
+            if (comboboxPrinters.SelectedValue == null) {
+                return;
+            }
             int iIndex = (int)comboboxPrinters.SelectedValue;
             // Switches the shared settings to the selected printer before the dialog opens, so the
             // driver dialog edits that printer. This name change stays in effect unless Cancel
@@ -303,8 +306,10 @@ namespace Jalvanor.NBM_TS {
                                 break;
                         }//switch
                         // Only the first instance with a matching name is used.
+                        printer.Dispose();
                         break;          // we leave the loop, as this is sufficient
                     }//if
+                    printer.Dispose();
                 }//foreach  
             }//try
             catch {
@@ -318,6 +323,9 @@ namespace Jalvanor.NBM_TS {
                 // The null check covers a failure before GetInstances returned.
                 if (printerInstances != null) {
                     printerInstances.Dispose();
+                }
+                if (printerClass != null) {
+                    printerClass.Dispose();
                 }
             }//finally
         }//DisplayPrinterInfos
@@ -345,19 +353,22 @@ namespace Jalvanor.NBM_TS {
         //*********************************************************************
         private void buttonOK_Click(object sender, EventArgs e) {
             // Valid as an index because each pair's value equals its position in m_Printers.
+            if (comboboxPrinters.SelectedValue == null) {
+                return;
+            }
             int iIndex = (int)comboboxPrinters.SelectedValue;
             if (m_Printers[iIndex].DisplayString != CSharedObjects.PrinterSettings.PrinterName) {
                 CSharedObjects.PrinterSettings.PrinterName = m_Printers[iIndex].DisplayString;
-                // A change is reverted only when the new name differs from the recorded one and is
-                // invalid. Example: recorded "Lab", user picks "PDF", and IsValid is false, so the
-                // name goes back to "Lab". A valid choice is kept.
-                if ((m_Printers[iIndex].DisplayString != m_strCurrentPrinter) && (!CSharedObjects.PrinterSettings.IsValid)) {
-                    // invalid settings: fall back to the previous printer
-                    Trace.WriteLine("0019");
-                    Trace.Flush();
-                    // Restores the printer that was active when the dialog loaded.
-                    CSharedObjects.PrinterSettings.PrinterName = m_strCurrentPrinter;
-                }
+            }
+            // A change is reverted only when the new name differs from the recorded one and is
+            // invalid. Example: recorded "Lab", user picks "PDF", and IsValid is false, so the
+            // name goes back to "Lab". A valid choice is kept.
+            if ((m_Printers[iIndex].DisplayString != m_strCurrentPrinter) && (!CSharedObjects.PrinterSettings.IsValid)) {
+                // invalid settings: fall back to the previous printer
+                Trace.WriteLine("0019");
+                Trace.Flush();
+                // Restores the printer that was active when the dialog loaded.
+                CSharedObjects.PrinterSettings.PrinterName = m_strCurrentPrinter;
             }
         }//buttonOK_Click
 
