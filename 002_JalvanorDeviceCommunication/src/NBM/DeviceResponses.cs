@@ -628,7 +628,7 @@ namespace Jalvanor.DeviceCommunication.NBM
         m_strProdID          = CResponseHelper.GetUnmodifyedString(astrSingle[n++]);
         m_strOrderingNo      = CResponseHelper.GetUnmodifyedString(astrSingle[n++]);
         m_strSerialNo        = CResponseHelper.GetUnmodifyedString(astrSingle[n++]);
-        m_CalDate            = DateTime.ParseExact(astrSingle[n++].Trim(), "dd.MM.yy", NumberFormatInfo.InvariantInfo);
+        m_CalDate            = DateTime.ParseExact(astrSingle[n++].Trim(), "dd.MM.yy", DateTimeFormatInfo.InvariantInfo);
         m_nCalInterval       = int.Parse(astrSingle[n++]);
         m_rRefEFieldStrength = float.Parse(astrSingle[n++], NumberFormatInfo.InvariantInfo);
         m_eConnectionType    = (teNBM)Enum.Parse(typeof(teNBM), astrSingle[n++]);
