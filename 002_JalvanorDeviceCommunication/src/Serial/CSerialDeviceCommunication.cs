@@ -220,7 +220,12 @@ namespace Jalvanor.DeviceCommunication.Serial
                 Buffer[i] = 0;
             }
 
-            nRetLen = SourceStream.Read(Buffer, 0, nTargetLen);
+            int nChunk;
+            nRetLen = 0;
+            while (nRetLen < nTargetLen && (nChunk = SourceStream.Read(Buffer, nRetLen, nTargetLen - nRetLen)) > 0)
+            {
+                nRetLen += nChunk;
+            }
             return nRetLen;
         }
         private void SendStreamXModem1kThreadFunc(object o)
@@ -314,7 +319,13 @@ namespace Jalvanor.DeviceCommunication.Serial
             {
                 if (m_fAbortXModem1k)
                 {
-                    m_serialPort.Write(new byte[] { 0x18, 0x18, 0x18 }, 0, 3);// Transmit three cancels
+                    try
+                    {
+                        m_serialPort.Write(new byte[] { 0x18, 0x18, 0x18 }, 0, 3);// Transmit three cancels
+                    }
+                    catch (Exception)
+                    {
+                    }
                     m_StatusQueue.Enqueue(teStatus.XMODEM1K_USER_ABORT);
                     return;
                 }
@@ -375,9 +386,22 @@ namespace Jalvanor.DeviceCommunication.Serial
             {
                 nSerialPortByte = 0;
                 m_serialPort.ReadTimeout = 100;
+                int nEOTCounter = 0;
 
                 do
                 {
+                    if (m_fAbortXModem1k)
+                    {
+                        m_StatusQueue.Enqueue(teStatus.XMODEM1K_USER_ABORT);
+                        return;
+                    }
+                    if (++nEOTCounter > nWaitingCTimeout * 10)     // 100 ms a try: as long as 'C' is waited for
+                    {
+                        Trace.WriteLine("0116");
+                        Trace.Flush();
+                        m_StatusQueue.Enqueue(teStatus.READ_TIMEOUT);
+                        return;
+                    }
                     m_serialPort.Write(new byte[] { 0x04 }, 0, 1);
 
                     try
@@ -629,7 +653,7 @@ namespace Jalvanor.DeviceCommunication.Serial
             try
             {
                 m_serialPort.DiscardInBuffer();
-                if (m_nOldReadTimeout != Cmd.ReadTimeout)
+                if (m_serialPort.ReadTimeout != Cmd.ReadTimeout)
                 {
                     m_nOldReadTimeout = Cmd.ReadTimeout;
                     m_serialPort.ReadTimeout = Cmd.ReadTimeout;
