@@ -85,6 +85,10 @@ namespace Jalvanor.DatasetArchive.NBM
 		/// <param name="Path">The full pathname of the file "index.bin".</param>
 		public void CreateArchive(string Path)
 		{
+			if(IsOpened)
+			{
+				CloseArchive();
+			}
 			m_strIndexFilePath = Path;
 			BuildFolderPaths();
 			try
