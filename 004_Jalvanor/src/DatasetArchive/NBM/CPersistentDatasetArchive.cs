@@ -273,7 +273,10 @@ namespace Jalvanor.DatasetArchive.NBM
             // that derives from CDatasetheader
             Header = CDatasetHeader.NewDatasetHeader(Type, DataReader);
             if (Header == null)
+            {
+                DataReader.Close();
                 return null;
+            }
 
             // Iterate file stream as long as dataset header or one of its sub dataset are 
             // read out (one sub dataset = only one BinaryReader.Read..-call!)
@@ -283,7 +286,10 @@ namespace Jalvanor.DatasetArchive.NBM
                 // depending on dataset type derived type of sub dataset is generated
                 CurrentSubDataset = CSubDataset.NewSubDataset(Header.DatasetFineType, DataReader, Header.Version);
                 if (CurrentSubDataset == null)
+                {
+                    DataReader.Close();
                     return null;
+                }
 
                 SubDatasets.Add(CurrentSubDataset);
             }
@@ -372,6 +378,7 @@ namespace Jalvanor.DatasetArchive.NBM
             {
                 Trace.WriteLine("0033");
                 Trace.Flush();
+                VoiceCommentStream.Close();
                 return null;
             }
 
@@ -442,6 +449,7 @@ namespace Jalvanor.DatasetArchive.NBM
             catch
             {
                 Image = null;
+                ImageStream.Close();
                 Trace.WriteLine("0029");
                 Trace.Flush();
             }
