@@ -114,7 +114,17 @@ namespace Jalvanor.DatasetArchive.NBM
                 {
                     // Read content.
                     Stream strmZipStream = m_zipFile.GetInputStream(zipEntry);
-                    m_IndexFileStream = FromZipStreamToMemoryStream(strmZipStream);
+                    try
+                    {
+                        m_IndexFileStream = FromZipStreamToMemoryStream(strmZipStream);
+                    }
+                    catch
+                    {
+                        strmZipStream.Close();
+                        m_zipFile.Close();
+                        m_zipFile = null;
+                        throw;
+                    }
                     strmZipStream.Close();
                     strmZipStream = null;
                     break;
@@ -125,6 +135,8 @@ namespace Jalvanor.DatasetArchive.NBM
             {
                 Trace.WriteLine("0124");
                 Trace.Flush();
+                m_zipFile.Close();
+                m_zipFile = null;
                 throw new FileNotValidException();
             }
 
