@@ -48,14 +48,15 @@ namespace Jalvanor.Graph
 			if (m_aPoints[iLength-1].X <XMin)
 				return false;
 
-			// Check the points' ordinates against YMin and YMax
+			// Check the points' ordinates against YMin and YMax: a line may cross the range with no point inside
+			float yLow = float.MaxValue, yHigh = float.MinValue;
 			for (int i = 0; i < iLength; i++)
 			{
-				if (m_aPoints[i].Y >= YMin || m_aPoints[i].Y <= YMax)
-					return true;
+				yLow = Math.Min(yLow, m_aPoints[i].Y);
+				yHigh = Math.Max(yHigh, m_aPoints[i].Y);
 			}
 
-			return false;
+			return yHigh >= YMin && yLow <= YMax;
 		}
 
 		public override void Paint(Graphics g, ref Rectangle ClientRect)
@@ -85,7 +86,8 @@ namespace Jalvanor.Graph
 				}
 			}
 
-			g.DrawLines(base.m_Pen, alPointF.ToArray());
+			if (alPointF.Count >= 2)
+				g.DrawLines(base.m_Pen, alPointF.ToArray());
 		}
 
 	}
