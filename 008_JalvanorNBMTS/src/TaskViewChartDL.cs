@@ -606,6 +606,16 @@ namespace Jalvanor.NBM_TS
 
 		protected override void Dispose(bool disposing)
 		{
+			if (disposing)
+			{
+				// the shared objects live on: a disposed view's graph must not be drawn again
+				CSharedObjects.DateFormatChanged -= HandleFormatChanged;
+				CSharedObjects.TimeFormatChanged -= HandleFormatChanged;
+				CSharedObjects.GPSFormatChanged -= HandleFormatChanged;
+				CSharedObjects.MainFormInitialCmdsFinished -= HandleFormatChanged;
+				CSharedObjects.CommManager.Disconnected -= CommManager_ConnectionChanged;
+				CSharedObjects.CommManager.Connecting -= CommManager_ConnectionChanged;
+			}
 			if (disposing && (components != null))
 			{
 				components.Dispose();

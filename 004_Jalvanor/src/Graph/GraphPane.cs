@@ -1390,8 +1390,8 @@ namespace Jalvanor.Graph
         /// </summary>
         private void _Update(Graphics g, ref Rectangle ClientRect)
         {
-            m_nLastPaintedObjectIndex += 1;
-            for (int i = m_nLastPaintedObjectIndex; i < m_lGraphicalObjects.Count; i++)
+            int nFirstNewIndex = m_nLastPaintedObjectIndex + 1;
+            for (int i = nFirstNewIndex; i < m_lGraphicalObjects.Count; i++)
             {
                 CGraphicalObject obj = m_lGraphicalObjects[i];
                 obj.Paint(g, ref ClientRect);
@@ -1570,6 +1570,22 @@ namespace Jalvanor.Graph
             if (disposing && (components != null))
             {
                 components.Dispose();
+            }
+            if (disposing)
+            {
+                if (m_Bitmap != null)
+                {
+                    m_Bitmap.Dispose();
+                    m_Bitmap = null;
+                }
+                if (m_PenZoomRect != null)
+                {
+                    m_PenZoomRect.Dispose();
+                }
+                if (m_Crosshair01 != null && m_Crosshair01.Pen != null)
+                {
+                    m_Crosshair01.Pen.Dispose();
+                }
             }
             base.Dispose(disposing);
         }
