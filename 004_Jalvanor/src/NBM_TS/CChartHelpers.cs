@@ -625,7 +625,7 @@ namespace Jalvanor.NBM_TS
 
 			double fPreviousValueEHP = 1;
 			if (eDisplay == teNBM.DISPLAY_POST_AVG)
-				fPreviousValueEHP = dshTIM.TempPostAvgValuesE[StartIndex];
+				fPreviousValueEHP = dshTIM.TempPostAvgValuesE[StartIndex == 0 ? 0 : StartIndex - 1];
 			
 			int nIndex = 0;
 			float fY;
@@ -1209,9 +1209,10 @@ namespace Jalvanor.NBM_TS
 			CGraphicalObjectFilledRectangle r = new CGraphicalObjectFilledRectangle();
 			r.Pen = new Pen(Color.FromArgb(128, 128, 128, 128));
 			float y1, y2;
-			y = (float)CSharedObjects.UnitConversionEHP(dshLFP.TempYMin, dshLFP.Unit, dshLFP.TempUnit);
+			teNBM eEHPUnit = CSharedObjects.GetBaseUnitforEHPVal(dshLFP.FieldTyp);
+			y = (float)CSharedObjects.UnitConversionEHP(dshLFP.TempYMin, eEHPUnit, dshLFP.TempUnit);
 			y1 = y;
-			y = (float)CSharedObjects.UnitConversionEHP(dshLFP.TempYMax, dshLFP.Unit, dshLFP.TempUnit);
+			y = (float)CSharedObjects.UnitConversionEHP(dshLFP.TempYMax, eEHPUnit, dshLFP.TempUnit);
 			y2 = y;
 			double freqX = (dshLFP.FirstValidBinOfSpectrum - 2) * dshLFP.FrequResolution;
 			r.Points[0] = new PointF(-1, y1);
@@ -1265,7 +1266,7 @@ namespace Jalvanor.NBM_TS
 					fX = -fHistoryDuration + i * fTimeInterval;
 					objects[nIndex].Points[0] = new PointF(fX, fY);
 					
-					fY = (float)CSharedObjects.UnitConversion(subDataset.RssMax, dshWPH.Unit, dshWPH.TempUnit);
+					fY = (float)CSharedObjects.UnitConversionEHP(subDataset.RssMax, dshWPH.Unit, dshWPH.TempUnit);
 					if (i == nIndLast)
 						fX = 0;
 					else
@@ -2279,7 +2280,7 @@ namespace Jalvanor.NBM_TS
 				}
 				else
 				{
-					fValue = CSharedObjects.UnitConversion(sub.RssMax, dshWPH.Unit, dshWPH.TempUnit);
+					fValue = CSharedObjects.UnitConversionEHP(sub.RssMax, dshWPH.Unit, dshWPH.TempUnit);
 					Marker1Val = CSharedObjects.TriadValueGraphToString(fValue, dshWPH.TempUnit, dshWPH.TempResultsFormat);
 				}
 			}
@@ -3112,7 +3113,8 @@ namespace Jalvanor.NBM_TS
 
 			if (i == 0)
 			{
-				fValueR = ((CSubDatasetWPH)SubDatasets[i + 1]).RssMax;
+				if (nNoSubs > 1)
+					fValueR = ((CSubDatasetWPH)SubDatasets[i + 1]).RssMax;
 			}
 			else if (i == (nNoSubs - 1))
 			{
