@@ -619,7 +619,7 @@ namespace Jalvanor.NBM_TS
       DefaultDictionary.Add("WizardBmpDownloadCaption", "Download Screen Dump");
       DefaultDictionary.Add("WSBmpDownloadGetBmpHeader1", "Screen Dump");
       DefaultDictionary.Add("WSBmpDownloadGetBmpHeader2", "Download and store a device screen dump.");
-      DefaultDictionary.Add("buttonWSBmpDownloadGet", "Aktualisieren");
+      DefaultDictionary.Add("buttonWSBmpDownloadGet", "Refresh");
       DefaultDictionary.Add("buttonWSBmpDownloadSave", "Save...");
       DefaultDictionary.Add("buttonWSBmpDownloadClose", "Close");
 
