@@ -711,7 +711,11 @@ namespace Jalvanor.NBM_TS
 
 			var rest = iCountSub % 2;
 			var pos = 0;
-			if (rest == 0)
+			if (iCountSub == 0)
+			{
+				dshLFT.TempActMedianValue = -1.0;
+			}
+			else if (rest == 0)
 			{
 				pos = Math.Max(iCountSub / 2 - 1, 0);
 				dshLFT.TempActMedianValue = 0.5 * (tempAct[pos] + tempAct[pos + 1]);
@@ -965,7 +969,11 @@ namespace Jalvanor.NBM_TS
 
 			var rest = iCountSub % 2;
 			var pos = 0;
-			if (rest == 0)
+			if (iCountSub == 0)
+			{
+				dshDCT.TempActMedianValue = -1.0;
+			}
+			else if (rest == 0)
 			{
 				pos = Math.Max(iCountSub / 2 - 1, 0);
 				dshDCT.TempActMedianValue = 0.5 * (tempAct[pos] + tempAct[pos + 1]);
