@@ -2154,7 +2154,7 @@ namespace Jalvanor.NBM_TS
                 {
                     ArrCellValues = new Byte[1];
 
-                    CSubDatasetWPH subDSWPH = (CSubDatasetWPH)SubDatasets[i];
+                    CSubDatasetWPH subDSWPH = (CSubDatasetWPH)SubDatasets[Count - i - 1];
                     ArrCellValues[0] = SignalStatusForValueEHPLimit(dshWPH.Unit, subDSWPH.RssMax);
 
                     lstSignalStatus.Add(ArrCellValues);
@@ -2685,7 +2685,7 @@ namespace Jalvanor.NBM_TS
                     ArrCellValues[iMax++] = CSharedObjects.HP01UnitTypforRangeToString(subDSDCT.MeasRangeTotal, dshDCT.TempUnit, subDSDCT.Total);
                     if (GPSDataVisible)
                     {
-                        if (String.Compare(ArrCellValues[iMax-2], "--") == 0)
+                        if (String.Compare(ArrCellValues[iMax-3], "--") == 0)
                         {
                             ArrCellValues[iMax++] = ArrCellValues[iMax++] = ArrCellValues[iMax++] = "--";
                         }
