@@ -254,9 +254,9 @@ namespace Jalvanor.NBM_TS
             lo.X            = 0;
             
             // With ItemHeight 15 and 3 rows the list needs 45 pixels; if the label's screen Y plus
-            // the control height plus 45 exceeds the screen height, the box sits at the top,
+            // the control height plus 45 exceeds the screen bottom, the box sits at the top,
             // otherwise its bottom aligns with the control's bottom.
-            if(p.Y + Height + itemsHeight  > screenBounds.Height)   //  Not Enough room below ctrl for the list
+            if(p.Y + Height + itemsHeight  > screenBounds.Bottom)   //  Not Enough room below ctrl for the list
                 lo.Y    = 0;
             else
                 lo.Y    = Height - m_Combobox.Height;
