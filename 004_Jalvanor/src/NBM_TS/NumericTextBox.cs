@@ -91,6 +91,11 @@ namespace Jalvanor.NBM_TS
         {
           base.OnKeyPress( e );
         }
+        else if ( e.KeyChar == (char)13 )
+        {
+          if ( EnterKeyPress != null ) EnterKeyPress( this, EventArgs.Empty );
+          e.Handled = true;
+        }
         else
         {
           e.Handled = true;
