@@ -149,6 +149,12 @@ namespace Jalvanor.NBM_TS
       {
       }
 
+      finally
+      {
+        if ( Box != m_OKBox )
+        { Box.Dispose(); }
+      }
+
       return Result;
     }
 
