@@ -16,6 +16,8 @@ namespace Jalvanor.NBM_TS
         private string m_strButtonItemConnect;
         private string m_strButtonItemDisconnect;
 
+        private bool m_bCommEventsRegistered;
+
         public TaskViewContainerCommBase()
         {
             InitializeComponent();
@@ -39,6 +41,7 @@ namespace Jalvanor.NBM_TS
         {
             CSharedObjects.CommManager.Connected += CommManager_Connected;
             CSharedObjects.CommManager.Disconnected += CommManager_Disconnected;
+            m_bCommEventsRegistered = true;
         }
 
         protected override void OnLoad(EventArgs e)
@@ -141,6 +144,12 @@ namespace Jalvanor.NBM_TS
 
         protected override void Dispose(bool disposing)
         {
+            if (disposing && m_bCommEventsRegistered)
+            {
+                CSharedObjects.CommManager.Connected -= CommManager_Connected;
+                CSharedObjects.CommManager.Disconnected -= CommManager_Disconnected;
+                m_bCommEventsRegistered = false;
+            }
             if (disposing && (components != null))
             { components.Dispose(); }
             base.Dispose(disposing);
