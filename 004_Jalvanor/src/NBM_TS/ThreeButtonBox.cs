@@ -93,7 +93,7 @@ namespace Jalvanor.NBM_TS
             int ButtonCenter = panelButtons.Width / 2;
 
             // shift buttons to the left so that they stay centered
-            ButtonCenter -= (buttonNo.Width + buttonYes.Width + 20) / 2;
+            ButtonCenter -= (buttonNo.Width + buttonYes.Width + buttonExit.Width + 40) / 2;
 
             buttonYes.Location = new Point(ButtonCenter, buttonYes.Location.Y);
             buttonNo.Location = new Point(ButtonCenter + buttonYes.Width + 20, buttonNo.Location.Y);
