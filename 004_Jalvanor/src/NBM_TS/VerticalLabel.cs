@@ -76,8 +76,10 @@ namespace Jalvanor.NBM_TS
 
             gf.DrawString(Text, this.Font, bsh, rectf, drawformat);
             gf.Transform = mOld;
+            mOld.Dispose();
 
             bsh.Dispose();
+            drawformat.Dispose();
         }
     }
 }
