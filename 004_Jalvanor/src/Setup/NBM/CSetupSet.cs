@@ -29,7 +29,7 @@ namespace Jalvanor.Setup.NBM
                 if(!strFile.StartsWith(PN))
                     strFile = PN + strFile;
 
-                return strDir + @"\" + strFile;
+                return System.IO.Path.Combine(strDir, strFile);
             }
             catch
             {
@@ -121,7 +121,7 @@ namespace Jalvanor.Setup.NBM
                 Trace.WriteLine("0074\t" + Excep.GetType().ToString());
                 Trace.Flush();
 
-                return;
+                throw;
 			}
 		}
 
