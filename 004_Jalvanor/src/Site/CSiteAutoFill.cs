@@ -246,8 +246,8 @@ namespace Jalvanor.Site
 
 			DataRow aDataRow = m_DataTableSites.NewRow();
 			aDataRow[0]=iIndex;
-			aDataRow[1]=Latitude;
-			aDataRow[2]=Longitude;
+			aDataRow[1]=double.Parse(Latitude.ToString(m_strFormat, NumberFormatInfo.InvariantInfo), NumberFormatInfo.InvariantInfo);
+			aDataRow[2]=double.Parse(Longitude.ToString(m_strFormat, NumberFormatInfo.InvariantInfo), NumberFormatInfo.InvariantInfo);
 			aDataRow[3]=Site;
 			m_DataTableSites.Rows.Add(aDataRow);
 		}
