@@ -113,13 +113,18 @@ namespace Jalvanor.Standard.NBM
 
 			if (bw == null) return;
 
-			bw.Write(m_abMagicBytes);
-			bw.Write(md5);
+			try
+			{
+				bw.Write(m_abMagicBytes);
+				bw.Write(md5);
 
-			foreach (CStandard stnd in Standards)
-				SaveHelper01(stnd, bw);
-
-			bw.Close();
+				foreach (CStandard stnd in Standards)
+					SaveHelper01(stnd, bw);
+			}
+			finally
+			{
+				bw.Close();
+			}
 		}
 		/// <summary>
 		/// Загружает файл предельных отношений, созданных разработчиком.
@@ -256,12 +261,18 @@ namespace Jalvanor.Standard.NBM
 				{
 					Trace.WriteLine("0012\t" + e.GetType().ToString());
 					Trace.Flush();
-					break;
+					continue;
 				}
 				
-				bw.Write(m_abMagicBytes);
-				SaveHelper01(stnd, bw);
-				bw.Close();
+				try
+				{
+					bw.Write(m_abMagicBytes);
+					SaveHelper01(stnd, bw);
+				}
+				finally
+				{
+					bw.Close();
+				}
 			}
 
 		}
