@@ -17,6 +17,7 @@ namespace Jalvanor.NBM_TS
         private int m_nMaxAvgTime;
         private Jalvanor.CRingQueue<sVALUE_CALC_RES> m_ValAvgQueue = new Jalvanor.CRingQueue<sVALUE_CALC_RES>(0x384);
         private bool m_fLockedMeas;
+        private readonly object m_LockMeasObj = new object();
         public const int m_nMAX_HISTORY_BUFFER_SIZE = 200;
         private int m_nSampleRateLiveMeas_ms;
         private int m_nSampleRateLiveMeas_Hz;
@@ -230,9 +231,7 @@ namespace Jalvanor.NBM_TS
 
         private void CheckLockedMeas()
         {
-            while (this.m_fLockedMeas)
-            {
-            }
+            System.Threading.Monitor.Enter(this.m_LockMeasObj);
             this.m_fLockedMeas = true;
         }
 
@@ -500,6 +499,7 @@ namespace Jalvanor.NBM_TS
         private void ResetLocekdMeas()
         {
             this.m_fLockedMeas = false;
+            System.Threading.Monitor.Exit(this.m_LockMeasObj);
         }
 
         private void ResetMinMax()
@@ -507,6 +507,7 @@ namespace Jalvanor.NBM_TS
             this.m_sMeasData.sMin.rdResultRSS = 99999.0;
             this.m_sMeasData.sMin.rdResultRSS_S = 99999.0;
             this.m_sMeasData.sMin.rdResultRSS_E = 99999.0;
+            this.m_sMeasData.sMin.rdResultRSS_H = 99999.0;
             this.m_sMeasData.sMax.rdResultRSS = 0.0;
             this.m_sMeasData.sMax.rdResultRSS_S = 0.0;
             this.m_sMeasData.sMax.rdResultRSS_E = 0.0;
@@ -646,9 +647,9 @@ namespace Jalvanor.NBM_TS
 
         public void StopTimerMeas()
         {
-            if (this.m_sZeroingVal.eZeroFlag == teCIB_ZERO_FLAG.DO_ZERO_WAIT_FOR_HISTORY_INTERVAL_FINISH)
+            if (this.m_sZeroingVal.eZeroFlag == teCIB_ZERO_FLAG.DO_ZERO_WAIT_FOR_TCS_INTERVAL_FINISH)
             {
-                this.m_sZeroingVal.eZeroFlag = teCIB_ZERO_FLAG.DO_ZERO_WAIT_FOR_TCS_INTERVAL_FINISH;
+                this.m_sZeroingVal.eZeroFlag = teCIB_ZERO_FLAG.DO_ZERO_WAIT_FOR_HISTORY_INTERVAL_FINISH;
             }
         }
 
@@ -701,7 +702,7 @@ namespace Jalvanor.NBM_TS
             if (this.m_sZeroingVal.fAutoZero)
             {
                 this.m_sZeroingVal.nActZeroInterval_ms += this.m_nSampleRateLiveMeas_ms;
-                if (this.m_sZeroingVal.nActZeroInterval_ms == this.m_sZeroingVal.nZeroInterval_ms)
+                if (this.m_sZeroingVal.nActZeroInterval_ms >= this.m_sZeroingVal.nZeroInterval_ms)
                 {
                     this.m_sZeroingVal.nActZeroInterval_ms = 0;
                     if (this.m_fTimerRunning)
