@@ -106,13 +106,17 @@ namespace Jalvanor.NBM_TS
 		    var newsize = m_DefaultActValueFontSize * fontratio * 3;
 
 		    this.labelActValue.Font = new Font(font.Name, newsize, font.Style, font.Unit, font.GdiCharSet, font.GdiVerticalFont);
+		    if (this.labelActValue.Font != font) font.Dispose();      // an equal font is not taken over
 
 		    font = this.labelUnit.Font;
+		    var textfont = this.labelText.Font;
 
 		    newsize = m_DefaultUnitFontSize * fontratio * 1.5f;
 
 		    this.labelUnit.Font = new Font(font.Name, newsize, font.Style, font.Unit, font.GdiCharSet, font.GdiVerticalFont);
 		    this.labelText.Font = new Font(font.Name, newsize, font.Style, font.Unit, font.GdiCharSet, font.GdiVerticalFont);
+		    if (this.labelUnit.Font != font) font.Dispose();
+		    if (this.labelText.Font != textfont) textfont.Dispose();
 
 		    this.CalcLabel();
 	    }
