@@ -592,7 +592,10 @@ namespace Jalvanor.NBM_TS
 						}
 					}
 					while (!m_fDataReceivedFromCableInBetween);
-                    BecomeInactive();
+					if (m_fDataReceivedFromCableInBetween)
+					{
+						BecomeInactive();
+					}
 				}
 				CSharedObjects.CommManager.UnlockCmdQueue (m_nCmdQueueGroupID_LiveMeas);
 			}
