@@ -171,7 +171,7 @@ namespace Jalvanor.Setup.NBM
         }
 
         //---------------------------------------------------
-        public CSetup550(CSetup550 Source)
+        public CSetup550(CSetup550 Source) : this()
         {
             CopySetup(Source);
         }
