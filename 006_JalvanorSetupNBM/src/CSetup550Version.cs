@@ -158,7 +158,7 @@ namespace Jalvanor.Setup.NBM
             this.XML_name = strXML_name;
             this.FW_name = strFW_name;
             this.VersionReadWritePos = eReadWritePos;
-            this.SendString = true;
+            this.SendString = fString;
         }
         #region Functions for IComparable
         public int CompareTo(object obj)
