@@ -17,7 +17,7 @@ namespace Jalvanor.Setup.NBM
                 strFile = System.IO.Path.GetFileName(Path);
                 if (!strFile.StartsWith(PN))
                     strFile = PN + strFile;
-                return strPath + @"\" + strFile;
+                return System.IO.Path.Combine(strPath, strFile);
             }
             catch
             {
