@@ -19,6 +19,8 @@ namespace Jalvanor.Datasets.NBM
          Destination.m_nAvgSamples = Source.m_nAvgSamples;
          Destination.m_nAvgSamplesProgress = Source.m_nAvgSamplesProgress;;
          Destination.m_eAxis = Source.m_eAxis;
+         Destination.m_rfTemperature = Source.m_rfTemperature;
+         Destination.m_rfHumidity = Source.m_rfHumidity;
       }
 
       #endregion
