@@ -17,6 +17,8 @@ namespace Jalvanor.Datasets.NBM
          Destination.m_nTimerInterval = Source.m_nTimerInterval;
          Destination.m_TimerDuration = Source.m_TimerDuration;
          Destination.m_eAxis = Source.m_eAxis;
+         Destination.m_rfTemperature = Source.m_rfTemperature;
+         Destination.m_rfHumidity = Source.m_rfHumidity;
       }
 
       #endregion
