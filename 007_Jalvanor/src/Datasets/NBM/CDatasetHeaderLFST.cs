@@ -35,6 +35,7 @@ namespace Jalvanor.Datasets.NBM
             Destination.m_rRssMax = Source.m_rRssMax;
             Destination.m_rPeakFreq = Source.m_rPeakFreq;
             Destination.m_nFirstValidBinOfSpectrum = Source.m_nFirstValidBinOfSpectrum;
+            Destination.m_dFreqResolution = Source.m_dFreqResolution;
         }
 
         #region public properties
