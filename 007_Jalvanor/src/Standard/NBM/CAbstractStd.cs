@@ -54,7 +54,7 @@ namespace Jalvanor.Standard.NBM
                     strReform = value;
                     if (strReform.Length > MaxLengthStndName)
                     {
-                        strReform = strReform.Remove(MaxLengthStndName - 1, strReform.Length - MaxLengthStndName);
+                        strReform = strReform.Remove(MaxLengthStndName, strReform.Length - MaxLengthStndName);
                     }
                 }
                 m_strStandardName = strReform;
@@ -235,7 +235,7 @@ namespace Jalvanor.Standard.NBM
             nCount = Standard.HFieldSegmentsCount;
             if (nCount == 0)
             {
-                HStopFrequency = 10000000000;
+                HStopFrequency = 100000000000;
                 cs = new CStandardSegment();
                 cs.Frequency = Standard.HStartFrequency;
                 cs.Value = 27.5f;
