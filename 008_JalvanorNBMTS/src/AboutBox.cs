@@ -230,6 +230,8 @@ namespace Jalvanor.NBM_TS
 			CSharedObjects.PercentValueToString = CSharedObjects.PercentValueExportToString;
 			CSharedObjects.FreqToVariableTriadStringEHP = CSharedObjects.FreqToVariableTriadStringExportEHP;
 			// *** export values *** //
+			try
+			{
 			switch (Dataset.DatasetHeader.DatasetFineType)
 			{
 				case Jalvanor.Constants.NBM.teNBM.N1:		ExportToCSVDatasetN1(Dataset, swCSV);	break;
@@ -254,11 +256,15 @@ namespace Jalvanor.NBM_TS
 				case Jalvanor.Constants.NBM.teNBM.DCT_SHAPED:		
 					ExportToCSVDatasetDCT(Dataset, swCSV);	break;
 			}
+			}
+			finally
+			{
 			// *** restore the common styles *** //
 			CSharedObjects.NumberFormatInfo = nfiSave;
 			CSharedObjects.TriadValueToString = delSaveTriadValueToString;
 			CSharedObjects.PercentValueToString = delSavePercentValueToString;
 			CSharedObjects.FreqToVariableTriadStringEHP = delSaveFreqToVariableTriadStringEHP;
+			}
 		}
 
 		private string GetUnitString(Datasets.NBM.CDatasetHeader dsh)
