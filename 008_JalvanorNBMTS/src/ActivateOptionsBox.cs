@@ -95,7 +95,7 @@ namespace Jalvanor.NBM_TS
             CDeviceOptionResp Response;
             Response = (CDeviceOptionResp)Resp;
 
-            if (!Response.SuccessfullyParsed)
+            if (!Response.SuccessfullyParsed || m_aCheckBoxes == null)
             {
                 return;
             }
@@ -246,6 +246,11 @@ namespace Jalvanor.NBM_TS
         private void ActivateOptionsBox_FormClosed(object sender, FormClosedEventArgs e)
         {
             this.panelOptions.Controls.Clear();
+            foreach (CheckBoxWithBorders cb in m_aCheckBoxes)
+            {
+                if (cb != null)
+                    cb.Dispose();
+            }
             m_aCheckBoxes = null;
         }
 
