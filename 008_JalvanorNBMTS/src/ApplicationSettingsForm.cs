@@ -362,6 +362,7 @@ namespace Jalvanor.NBM_TS
 
             this.checkBoxSiteAutoFill.Checked = CApplicationSettings.GPSSiteDataAutoFill;
             this.labelPathSitesFileVal.Text = CApplicationSettings.GPSSitesPath;
+            m_fChangePathSitesFileValText = false;
 
             this.treeNodeReportInfo.Tag = CApplicationSettings.PrintReportInfoOrder;
             this.treeNodeReportTableValues.Tag = CApplicationSettings.PrintReportTableValuesOrder;
@@ -508,6 +509,8 @@ namespace Jalvanor.NBM_TS
             if (m_fChangePathSitesFileValText)
             {
                 m_fChangePathSitesFileValText = false;                          // Reset flag
+                CApplicationSettings.GPSSitesPath = labelPathSitesFileVal.Text;
+                Jalvanor.Site.CSiteAutoFill.LoadSites(CApplicationSettings.GPSSitesPath);
                 f = true;
             }
 
@@ -594,12 +597,14 @@ namespace Jalvanor.NBM_TS
 
         private void buttonPathLogo_Click(object sender, System.EventArgs e)
         {
-            OpenFileDialog dlg = new OpenFileDialog();
-            dlg.InitialDirectory = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Personal);
-            if (dlg.ShowDialog(this) == DialogResult.OK)
+            using (OpenFileDialog dlg = new OpenFileDialog())
             {
-                this.labelPathLogoVal.Text = dlg.FileName;
-                m_strActPathLogoVal = labelPathLogoVal.Text;        // Ensure the custom logo is used and not the default logo
+                dlg.InitialDirectory = System.Environment.GetFolderPath(System.Environment.SpecialFolder.Personal);
+                if (dlg.ShowDialog(this) == DialogResult.OK)
+                {
+                    this.labelPathLogoVal.Text = dlg.FileName;
+                    m_strActPathLogoVal = labelPathLogoVal.Text;        // Ensure the custom logo is used and not the default logo
+                }
             }
         }
 
@@ -655,30 +660,29 @@ namespace Jalvanor.NBM_TS
 
         private void buttonPathSitesFile_Click(object sender, System.EventArgs e)
         {
-            OpenFileDialog dlg = new OpenFileDialog();
-
-            string folder;
-            try
+            using (OpenFileDialog dlg = new OpenFileDialog())
             {
-                folder = Path.GetDirectoryName(CApplicationSettings.GPSSitesPath);
-                if (!Directory.Exists(folder))
-                    folder = Environment.GetFolderPath(System.Environment.SpecialFolder.Personal);
-            }
-            catch  // ArgumentException, PathTooLongException
-            {
-                folder = Environment.GetFolderPath(System.Environment.SpecialFolder.Personal);
-            }
-            dlg.InitialDirectory = folder;
-
-            dlg.Filter = "*.csv|*.csv";
-            if (dlg.ShowDialog(this) == DialogResult.OK)
-            {
-                labelPathSitesFileVal.Text = dlg.FileName;
-                if (labelPathSitesFileVal.Text != CApplicationSettings.GPSSitesPath)
+                string folder;
+                try
                 {
-                    CApplicationSettings.GPSSitesPath = labelPathSitesFileVal.Text;
-                    Jalvanor.Site.CSiteAutoFill.LoadSites(CApplicationSettings.GPSSitesPath);
-                    m_fChangePathSitesFileValText = true;
+                    folder = Path.GetDirectoryName(CApplicationSettings.GPSSitesPath);
+                    if (!Directory.Exists(folder))
+                        folder = Environment.GetFolderPath(System.Environment.SpecialFolder.Personal);
+                }
+                catch  // ArgumentException, PathTooLongException
+                {
+                    folder = Environment.GetFolderPath(System.Environment.SpecialFolder.Personal);
+                }
+                dlg.InitialDirectory = folder;
+
+                dlg.Filter = "*.csv|*.csv";
+                if (dlg.ShowDialog(this) == DialogResult.OK)
+                {
+                    labelPathSitesFileVal.Text = dlg.FileName;
+                    if (labelPathSitesFileVal.Text != CApplicationSettings.GPSSitesPath)
+                    {
+                        m_fChangePathSitesFileValText = true;
+                    }
                 }
             }
         }
@@ -692,6 +696,14 @@ namespace Jalvanor.NBM_TS
                 format = this.radioButtonGPSFormatMinDec.Tag as string;
             else
                 format = this.radioButtonGPSFormatDegDec.Tag as string;
+
+            // the list of a newly chosen sites file is edited
+            if (m_fChangePathSitesFileValText)
+            {
+                m_fChangePathSitesFileValText = false;
+                CApplicationSettings.GPSSitesPath = labelPathSitesFileVal.Text;
+                Jalvanor.Site.CSiteAutoFill.LoadSites(CApplicationSettings.GPSSitesPath);
+            }
 
             object[] result = Wizard.ShowWizard(CDictionary.GetDictionaryEntry("WizardEditSitesTitle"), new WSEditSites(), new object[] { format });
             if (result != null && result.Length != 0 && (bool)result[0])
