@@ -201,6 +201,11 @@ namespace Jalvanor.NBM_TS
 
             if (PrintPreview)
             {
+                if (m_PPDReport != null)
+                {
+                    m_PPDReport.Dispose();
+                }
+
                 m_PPDReport = new PrintPreviewDialog();
                 m_PPDReport.Document = m_PDReport;
                 m_PPDReport.WindowState = FormWindowState.Maximized;
@@ -480,10 +485,12 @@ namespace Jalvanor.NBM_TS
             {
                 Directory.CreateDirectory(sPath);
             }
-            catch
+            catch (Exception e)
             {
                 System.Diagnostics.Trace.WriteLine("0106");
                 System.Diagnostics.Trace.Flush();
+
+                OKBox.ShowDialog(e.Message, CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.ERROR);
 
                 return;
             }
@@ -510,10 +517,12 @@ namespace Jalvanor.NBM_TS
                         fFirstFileExported = true;
                     }
                 }
-                catch
+                catch (Exception e)
                 {
                     System.Diagnostics.Trace.WriteLine("0107");
                     System.Diagnostics.Trace.Flush();
+
+                    OKBox.ShowDialog(e.Message, CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.ERROR);
 
                     return;
                 }
