@@ -13,6 +13,7 @@ using System.Data;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Globalization;
+using System.Collections.Generic;
 
 namespace Jalvanor.NBM_TS {
     /// <summary>
@@ -280,7 +281,9 @@ namespace Jalvanor.NBM_TS {
 			int iAddWidth;
 
 			for( int i = 0, iColumnCount = this.dataGridViewIndex.ColumnCount; i < iColumnCount; i++ ) {
-				iTotalWidth += this.dataGridViewIndex.Columns[i].Width;
+				if( this.dataGridViewIndex.Columns[i].Visible ) {
+					iTotalWidth += this.dataGridViewIndex.Columns[i].Width;
+				}
 			}
 
 			iTotalWidth -= ColumnIndexComment.Width;
@@ -336,7 +339,7 @@ namespace Jalvanor.NBM_TS {
 					case SortOrder.None: {
 						// An unsorted column is appended as the lowest-priority key; for example,
 						// "Index ASC" becomes "Index ASC,Mode ASC".
-						m_AssignedDataView.Sort = sFilter + "," + column.DataPropertyName + " ASC";
+						m_AssignedDataView.Sort = ( sFilter.Length > 0 ? sFilter + "," : String.Empty ) + column.DataPropertyName + " ASC";
 						this.dataGridViewIndex.Columns[e.ColumnIndex].HeaderCell.SortGlyphDirection = SortOrder.Ascending;
 						break;
 					}
@@ -435,12 +438,16 @@ namespace Jalvanor.NBM_TS {
 
 			// Walks all view rows, including any not selected in the grid. Example: Selected
 			// values [true, false, true] with m_fDeSelectAll false raise events for rows 0 and 2.
+			List<int> lIndices = new List<int>();
 			for( int i = 0, iViewRowCount = m_AssignedDataView.Count; i < iViewRowCount; i++ ) {
 				if( (bool) m_AssignedDataView[i][sSelName] == !m_fDeSelectAll ) {
-					args = new IndexEventArgs( (int) m_AssignedDataView[i][sIndexName] );
-					ColumnSelectedClicked( this, args );
+					lIndices.Add( (int) m_AssignedDataView[i][sIndexName] );
 				}
             }
+			foreach( int iIndex in lIndices ) {
+				args = new IndexEventArgs( iIndex );
+				ColumnSelectedClicked( this, args );
+			}
 
 			// Flipped even when no row matched, so the next click handles the opposite Selected
 			// value.
@@ -466,13 +473,17 @@ namespace Jalvanor.NBM_TS {
 
 			// GetFirstRow and GetNextRow return -1 when no further selected row exists, which ends
 			// the loop; an empty selection raises nothing.
+			List<int> lIndices = new List<int>();
 			iSelectedRow = this.dataGridViewIndex.Rows.GetFirstRow( DataGridViewElementStates.Selected );
 			while( iSelectedRow >= 0 ) {
 				// Each selected grid row position is read from the view at the same position to
 				// get its Index value.
-				args = new IndexEventArgs( (int) m_AssignedDataView[iSelectedRow][sIndexName] );
-				ColumnSelectedClicked( this, args );
+				lIndices.Add( (int) m_AssignedDataView[iSelectedRow][sIndexName] );
 				iSelectedRow = this.dataGridViewIndex.Rows.GetNextRow( iSelectedRow, DataGridViewElementStates.Selected );
+			}
+			foreach( int iIndex in lIndices ) {
+				args = new IndexEventArgs( iIndex );
+				ColumnSelectedClicked( this, args );
 			}
 
 			this.dataGridViewIndex.Refresh();
