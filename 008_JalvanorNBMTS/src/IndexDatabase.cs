@@ -91,8 +91,16 @@ namespace Jalvanor.NBM_TS
                     }
                     try
                     {
-                        TextB5 = sDevice.Remove(sDevice.Length - 1, 1);
-                        m_AssignedDataView.RowFilter = sRowFilter.Remove(0, 4);
+                        if (sDevice.Length == 0)
+                        {
+                            TextB5 = string.Empty;
+                            m_AssignedDataView.RowFilter = "1=0";
+                        }
+                        else
+                        {
+                            TextB5 = sDevice.Remove(sDevice.Length - 1, 1);
+                            m_AssignedDataView.RowFilter = sRowFilter.Remove(0, 4);
+                        }
                         ButtonB5Enabled = true;
                     }
                     catch
