@@ -651,9 +651,9 @@ namespace Jalvanor.NBM_TS
 
 		#region Send Setups
 		/// <summary>
-		/// Every response here is treated as an error-code reply. A parsed non-zero code only
-		/// writes a trace line with the code and the current step; the chain moves to the next
-		/// field either way.
+		/// Every response here is treated as an error-code reply. A parsed non-zero code writes a
+		/// trace line with the code and the current step and ends the chain with an error message
+		/// instead of the success message.
 		/// </summary>
 		private void HandleSetSetupPara(CResponse Resp)
 		{
@@ -662,6 +662,8 @@ namespace Jalvanor.NBM_TS
 			{
 				Trace.WriteLine("0150\t" + ErrorCodeResp.ErrorCode.ToString() + " " + m_nSetSetupParaState.ToString());
 				Trace.Flush();
+				OKBox.ShowDialog("Setup failed", CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.ERROR);
+				return;
 			}
 
 			CCommand cmd = null;
@@ -714,8 +716,8 @@ namespace Jalvanor.NBM_TS
 					((CSetSpatialAvgModeCmd)cmd).SpatialAvgMode = m_CurrentSetup520.SpatialAvgMode.ToString();
 					break;
 
-				// The response to the spatial mode command ends the chain with a success message;
-				// its error code, like all the others, was only traced.
+				// The response to the spatial mode command ends the chain with a success message
+				// once its error code, like all the others, has been found to be zero.
 				case 9:
 					OKBox.ShowDialog(CDictionary.GetDictionaryEntry("SetupsSentText"), 
 						CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.SUCCESS);
