@@ -75,6 +75,8 @@ namespace Jalvanor.NBM_TS
                 List<TaskViewBase> lstTaskViews = new List<TaskViewBase>(5);
                 for (int n = 0; n < nAddOnFiles; n++)
                 {
+                    try
+                    {
                     bAddReferences = false;
                     asm = Assembly.ReflectionOnlyLoadFrom(aAddOnFullFileNames[n]);
                     foreach (AssemblyName asmname in asm.GetReferencedAssemblies())
@@ -96,6 +98,10 @@ namespace Jalvanor.NBM_TS
                                 break;
                             }
                         }
+                    }
+                    }
+                    catch
+                    {
                     }
                 }
                 m_aTaskViews = lstTaskViews.ToArray();
