@@ -204,6 +204,8 @@ namespace Jalvanor.NBM_TS
                     {
                         this.panelLeft.Controls.Remove(labelOptions[i]);
                         this.panelRight.Controls.Remove(labelOptionNames[i]);
+                        labelOptions[i].Dispose();
+                        labelOptionNames[i].Dispose();
                     }
 
                     labelOptions = null;
