@@ -56,7 +56,7 @@ namespace Jalvanor.NBM_TS
             
             m_520Control.Owner      = this;
             m_520Control.Dock       = System.Windows.Forms.DockStyle.Fill;
-            m_550Control.Visible    = false;
+            m_520Control.Visible    = false;
 
 
             panelMain.Controls.Remove(labelReadOutSetups);
