@@ -261,6 +261,10 @@ namespace Jalvanor.NBM_TS
             {
                 Trace.WriteLine("0149" + "\t" + nErrorCode);
                 Trace.Flush();
+                CSharedObjects.OnCommSequenceEnded();
+                OKBox.ShowDialog(CDictionary.GetDictionaryEntry("SafetyStndsAddError"), 
+                    CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Blocked);
+                return;
             }
             SendNextStandard();
         }

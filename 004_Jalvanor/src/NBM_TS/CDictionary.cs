@@ -638,6 +638,7 @@ namespace Jalvanor.NBM_TS
       DefaultDictionary.Add("ribbonBarInfo", "Info");
       DefaultDictionary.Add("buttonItemOpenInWord", "Open in Word");
       DefaultDictionary.Add("SafetyStndsDeleteAllError", "An error occured while deleting existing safety standards.");
+      DefaultDictionary.Add("SafetyStndsAddError", "An error occurred while sending the safety standards.");
       DefaultDictionary.Add("WSZipExportCreateZipError", "An unexpected error occured while creating the ZIP file.");
 
       // Printer Test Report
