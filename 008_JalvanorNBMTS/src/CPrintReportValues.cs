@@ -1489,14 +1489,10 @@ namespace Jalvanor.NBM_TS
           {
             e.Graphics.DrawString(RowValues[j], fntCaption, Brushes.Black, p1_x[j], y);
           }
-          else if (j == 2)
-          {
-            e.Graphics.DrawString(RowValues[j], fntCaption, Brushes.Black, p1_x[j], y, p1c_Text);
-          }
           else
           {
-            if (((j - 3) < OverrangeSegments[i].Length) &&
-                 (OverrangeSegments[i][j - 3] == (byte)teOverrange.Above)) brText = Brushes.Red;
+            if (((j - 2) < OverrangeSegments[i].Length) &&
+                 (OverrangeSegments[i][j - 2] == (byte)teOverrange.Above)) brText = Brushes.Red;
             else brText = Brushes.Black;
 
             e.Graphics.DrawString(RowValues[j], fntCaption, brText, p1_x[j], y, p1c_Text);

@@ -562,7 +562,7 @@ namespace Jalvanor.NBM_TS
             height1 += dataGridView1.Rows[RowIndex].Height;
             if (ColWarnings[0][0] == 2)
             {
-                dataGridView1[0, RowIndex].Style.ForeColor = System.Drawing.Color.Red;
+                dataGridView1[2, RowIndex].Style.ForeColor = System.Drawing.Color.Red;
             }
             ShowLabelCaptionDVG1();
             SetDGV1ToMaxPossibleHeight(height1);
@@ -907,7 +907,7 @@ namespace Jalvanor.NBM_TS
                 {
                     if (ColWarnings[row][col] == 2)
                     {
-                        dataGridView1[col + 3, RowIndex].Style.ForeColor = System.Drawing.Color.Red;
+                        dataGridView1[col + 2, RowIndex].Style.ForeColor = System.Drawing.Color.Red;
                     }
                 }
             }
