@@ -153,6 +153,7 @@ namespace Jalvanor.NBM_TS
 			}
 			CSharedObjects.CommManager.Disconnected += new DisconnectedDelegate(this.disconn);
 
+			m_nRemoteRetries = 0;
 			SetRemoteOFF();
 		}
 
@@ -214,6 +215,7 @@ namespace Jalvanor.NBM_TS
 					System.Diagnostics.Trace.WriteLine("0134\t" + execption.GetType().ToString()); //UAC
 
 					System.Diagnostics.Trace.Flush(); 
+					OKBox.ShowDialog(this.WizardOwner, execption.Message, CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.Blocked);
 				}
 			}
 		}
@@ -277,7 +279,7 @@ namespace Jalvanor.NBM_TS
 		{
 			m_fScreenCmdSent = false;
 			CScreenshotResp StatusResp = (CScreenshotResp)Resp;
-			
+			Image oldImage = pictureBox.Image;
 			if (StatusResp.BitmapStream != null)
 			{
 				pictureBox.Image = Image.FromStream(StatusResp.BitmapStream);
@@ -294,6 +296,8 @@ namespace Jalvanor.NBM_TS
 					pictureBox.Image = m_EmptyImage550;
 				}
 			}
+			if (oldImage != null && oldImage != m_EmptyImage520 && oldImage != m_EmptyImage550)
+				oldImage.Dispose();
 			if (checkBoxWSBmpDownloadCyclic.Checked)
 			{
 				timerCyclic.Enabled = true;
