@@ -114,7 +114,8 @@ namespace Jalvanor.NBM_TS
 				TimerStatusEnabled = false;
 				this.LabelStatusText = CDictionary.GetDictionaryEntry("WSFWUpdateProgramming");
 	 			this.m_nNoOfBlocks = this.m_nStreamLength / (int)e.BlockSize;
-				this.m_nNoOfBlocks++;
+				if (this.m_nStreamLength % (int)e.BlockSize != 0)
+					this.m_nNoOfBlocks++;
 			}
 			this.m_nSentBlocks ++;
 			// Computed in float before truncation: 10 of 40 blocks gives 25.
