@@ -216,6 +216,11 @@ namespace Jalvanor.NBM_TS
 					return;
 				}
 
+				m_msReadme = null;
+				m_msFWUpdater1 = null;
+				m_msFWUpdater2 = null;
+				m_msFirmware = null;
+
 				// A part with an empty filename is skipped, and its stream is not filled.
 				if ((m_strReadmeFilename != string.Empty) && (ExtractReadme() == false))
 					return;
@@ -257,7 +262,8 @@ namespace Jalvanor.NBM_TS
 			// Element 1 of StartParameters is the bootloader version on the device; the trace
 			// records it next to the package's bootloader version.
 			Version bootloaderVersion = (Version)((object[])this.WizardOwner.StartParameters)[1];
-			Trace.WriteLine("Bootloader: V" + bootloaderVersion.ToString(3) + " -> V" + m_FWUpdaterVersion.ToString(3));
+			Trace.WriteLine("Bootloader: V" + bootloaderVersion.ToString(3) + " -> V" +
+							((m_FWUpdaterVersion.Build >= 0) ? m_FWUpdaterVersion.ToString(3) : m_FWUpdaterVersion.ToString()));
 			Trace.Flush();
 
 
