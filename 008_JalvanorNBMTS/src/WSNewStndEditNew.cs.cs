@@ -372,7 +372,13 @@ namespace Jalvanor.NBM_TS
         private void textBoxStndName_TextChanged(object sender, EventArgs e)
         {
             byte[] abyBuffer = m_Encoding.GetBytes(this.textBoxStndName.Text);
-            this.textBoxStndName.Text = m_Encoding.GetString(abyBuffer);
+            string sConverted = m_Encoding.GetString(abyBuffer);
+            if (sConverted != this.textBoxStndName.Text)
+            {
+                int iCaret = this.textBoxStndName.SelectionStart;
+                this.textBoxStndName.Text = sConverted;
+                this.textBoxStndName.SelectionStart = Math.Min(iCaret, sConverted.Length);
+            }
         }
 
         #endregion
