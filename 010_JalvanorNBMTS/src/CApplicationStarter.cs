@@ -97,6 +97,7 @@ namespace Jalvanor.NBM_TS
 			if ( e.ExceptionObject.GetType( ) == typeof( ObjectDisposedException ) )
 			{
 				Trace.WriteLine( "USB unplugged" );
+				Trace.Flush( );
 				MessageBox.Show( "You have unplugged the USB cable\nbefore you have closed the connection.\nThe application will be closed by the Operating System.", "USB unplugged", MessageBoxButtons.OK, MessageBoxIcon.Error );
 			}
 			else
@@ -108,6 +109,7 @@ namespace Jalvanor.NBM_TS
 		private void Application_ThreadException( object sender, System.Threading.ThreadExceptionEventArgs e )
 		{
 			Trace.WriteLine( e.Exception.GetType( ).ToString( ) + Environment.NewLine + e.Exception.Message + Environment.NewLine + e.Exception.StackTrace );
+			Trace.Flush( );
 			MessageBox.Show( "The application must be closed because of an unexpected error.", "Unexpected error", MessageBoxButtons.OK, MessageBoxIcon.Error );
 			Application.Exit( );
 		}
