@@ -1,4 +1,6 @@
 using System;
+using System.Globalization;
+using System.Threading;
 using Xunit;
 using Jalvanor.Constants.NBM;
 using Jalvanor.DeviceCommunication.NBM;
@@ -41,6 +43,29 @@ namespace Jalvanor.Tests
 
 			Assert.False(Resp.SuccessfullyParsed);
 			Assert.True(m_nParseErrors > 0);
+		}
+
+		[Fact]
+		public void ProbeCalibrationDateIsGregorianUnderAnyCulture()
+		{
+			const string strPart = "E,100000,6000000000,100,0.2,0,0,0,0,0,1,1,5,1e6,1.05,1e7,1.02,1e8,1,1e9,0.98,6e9,1.01";
+			CProbeDataResp Resp = (CProbeDataResp)new CGetProbeDataCmd().GetNewResponse();
+			Resp.ParseErrorHandler = delegate { m_nParseErrors++; };
+			Resp.RespString = "90,1,\"EF 0391\",\"PR-1\",\"2244/90/01\",\"P-77\",15.03.22,24,1,CONN_NBASE30,Shaped,3,\"Safety A\"," + strPart + "," + strPart;
+
+			CultureInfo Culture = Thread.CurrentThread.CurrentCulture;
+			try
+			{
+				// Thai culture counts years in the Buddhist era
+				Thread.CurrentThread.CurrentCulture = new CultureInfo("th-TH");
+				Assert.True(Resp.SuccessfullyParsed);
+				Assert.Equal(new DateTime(2022, 3, 15), Resp.CalibrationDate);
+			}
+			finally
+			{
+				Thread.CurrentThread.CurrentCulture = Culture;
+			}
+			Assert.Equal(0, m_nParseErrors);
 		}
 
 		[Fact]

@@ -42,6 +42,12 @@ namespace Jalvanor.Tests
 			Assert.Equal(teNBM.OFF, Loaded[1].SetupAssignment);
 		}
 
+		[Fact]
+		public void ProductNameIsPutBeforeAFileNameWithoutFolder()
+		{
+			Assert.Equal("550_site.nbc", CSetupSet.InsertProductNameInPath("site.nbc", "550_"));
+		}
+
 		/// <summary>The 520/510 view saves its one setup as CSetup520 constructs it.</summary>
 		[Fact]
 		public void Setup510IsSavedAndLoaded()

@@ -11,7 +11,10 @@ namespace Jalvanor.Tests
 
 		public void Dispose()
 		{
-			File.Delete(m_strPath);
+			if (Directory.Exists(m_strPath))
+				Directory.Delete(m_strPath, true);
+			else
+				File.Delete(m_strPath);
 		}
 
 		private static CStandardSegment Segment(double Frequency, float Value, float Steepness)
@@ -55,6 +58,31 @@ namespace Jalvanor.Tests
 			Assert.Equal(2e5, Reedited.GetHFieldSegment(0).Frequency);
 			Assert.Equal(0.5f, Reedited.GetHFieldSegment(0).Steepness);
 			Assert.Equal(1e9, Reedited.HStopFrequency);
+		}
+
+		[Fact]
+		public void LongStandardNameIsCutToItsFirst30Characters()
+		{
+			CStandard Stnd = new CStandard();
+			Stnd.StandardName = "ICNIRP 2020 general public, whole body";
+
+			Assert.Equal("ICNIRP 2020 general public, wh", Stnd.StandardName);
+		}
+
+		[Fact]
+		public void UserStandardsAfterOneThatCannotBeWrittenAreSaved()
+		{
+			CStandard First = new CStandard(), Second = new CStandard();
+			First.StandardName = "USER A";
+			Second.StandardName = "USER B";
+			// a folder of the first standard's file name: its file cannot be created
+			Directory.CreateDirectory(Path.Combine(m_strPath, "USER A.nbs"));
+
+			CStandardSet.SaveUserStandards(m_strPath, new CStandard[] { First, Second });
+			CStandard[] Loaded = CStandardSet.LoadUserStandards(m_strPath);
+
+			Assert.NotNull(Loaded);
+			Assert.Equal("USER B", Assert.Single(Loaded).StandardName);
 		}
 
 		[Fact]

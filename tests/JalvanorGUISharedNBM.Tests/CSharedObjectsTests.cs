@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using Jalvanor.Constants.NBM;
+using Jalvanor.Datasets.NBM;
 using Xunit;
 
 namespace Jalvanor.NBM_TS.Tests
@@ -183,6 +184,24 @@ namespace Jalvanor.NBM_TS.Tests
 		public void HP01UnitTypforRangeToString_RangeInTheDisplayUnit(teNBM Unit, string Expected)
 		{
 			Assert.Equal(Expected, CSharedObjects.HP01UnitTypforRangeToString(teNBM._60mT, Unit, 12.0));
+		}
+
+		#endregion
+
+		#region Chart values
+
+		[Fact]
+		public void MedianLFT_OfOnlyInvalidValuesIsInvalid()
+		{
+			CDatasetHeaderLFT Header = new CDatasetHeaderLFT();
+			CSubDatasetLFT Invalid = new CSubDatasetLFT();
+			Invalid.Rss = -1f;
+
+			CValuesChartHelpers.CalcActMedianValuesLFT(Header, new List<CSubDataset> { Invalid });
+			Assert.Equal(-1.0, Header.TempActMedianValue);
+
+			CValuesChartHelpers.CalcActMedianValuesLFT(Header, new List<CSubDataset> { Invalid, Invalid });
+			Assert.Equal(-1.0, Header.TempActMedianValue);
 		}
 
 		#endregion
