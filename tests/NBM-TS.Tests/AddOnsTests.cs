@@ -49,6 +49,24 @@ namespace NBM_TS.Tests
 		}
 
 		[Fact]
+		public void LoadAddOns_FileThatIsNoAssemblyBesideTheAddOn_StillLoadsTheAddOn()
+		{
+			File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DevComponents.DotNetBar.dll"), Path.Combine(m_strFolder, "DevComponents.DotNetBar.dll"));
+			Assert.False(TaskViewContainerAddOns.LoadAddOns(m_strFolder));		// no add-on: clears the views an earlier load kept
+			File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AddOnExample.dll"), Path.Combine(m_strFolder, "AddOnExample.dll"));
+			File.WriteAllText(Path.Combine(m_strFolder, "Broken.dll"), "not an assembly");
+
+			Assert.True(TaskViewContainerAddOns.LoadAddOns(m_strFolder));
+			using (Form f = new Form())
+			{
+				TaskViewContainerAddOns Container = new TaskViewContainerAddOns();
+				f.Controls.Add(Container);
+				f.Show();
+				Assert.Equal("Jalvanor.NBM_TS.AddOnExample.TaskViewAddOnExample", Assert.Single(Container.TaskViews).GetType().FullName);
+			}
+		}
+
+		[Fact]
 		public void LoadAddOns_EmptyOrMissingFolder_LoadsNone()
 		{
 			Assert.False(TaskViewContainerAddOns.LoadAddOns(m_strFolder));

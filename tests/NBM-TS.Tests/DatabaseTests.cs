@@ -220,6 +220,28 @@ namespace NBM_TS.Tests
 		}
 
 		[Fact]
+		public void ShiftClickSortsTheUnsortedIndexAndAllTicksEveryDatasetOfAViewSortedByTheTicks()
+		{
+			Ui(delegate
+			{
+				OpenThreeDatasets();
+				Action<string> HeaderClick = Name => typeof(DataGridView).GetMethod("OnColumnHeaderMouseClick", BindingFlags.Instance | BindingFlags.NonPublic)
+					.Invoke(Index, new object[] { new DataGridViewCellMouseEventArgs(Index.Columns[Name].Index, -1, 0, 0, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)) });
+				// Shift held down: Mono's X11 keyboard keeps the pressed keys in its state table
+				object Keyboard = typeof(Control).Assembly.GetType("System.Windows.Forms.XplatUIX11").GetField("Keyboard", BindingFlags.Static | BindingFlags.NonPublic).GetValue(null);
+				byte[] abKeys = (byte[])Keyboard.GetType().GetField("key_state_table", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(Keyboard);
+				abKeys[(int)Keys.ShiftKey] = 0x80;
+				try { HeaderClick("ColumnIndexSN"); }
+				finally { abKeys[(int)Keys.ShiftKey] = 0; }
+				Assert.Equal(new[] { "B-00999", "S-00142", "S-00142" }, IndexColumn("ColumnIndexSN"));
+
+				HeaderClick("ColumnIndexSel");
+				Click(s_Tvc.DockWindowIndexContent, "buttonSelectAll");
+				Assert.Equal(new[] { 0, 1, 2 }, s_Tvc.SelectedDatasetIndices);
+			});
+		}
+
+		[Fact]
 		public void InfoViewCommentAndSiteSurviveReopeningAndImageBoxShowsTheImage()
 		{
 			Ui(delegate

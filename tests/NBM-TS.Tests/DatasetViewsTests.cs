@@ -261,6 +261,35 @@ namespace NBM_TS.Tests
 		}
 
 		[Fact]
+		public void ValuesViewShowsAValueAboveTheLimitRedInTheValueColumn()
+		{
+			TaskViewValuesDL View = Show(new TaskViewValuesDL());
+			View.BecomeActive();
+			DataGridView Grid = Find<DataGridView>(View, "dataGridView1");
+
+			// spatial dataset of one position, its value above the probe's maximum
+			CDataset Spatial = StandInDataset(4);
+			Spatial.SubDatasets.RemoveRange(1, Spatial.SubDatasets.Count - 1);
+			((CSubDatasetS1)Spatial.SubDatasets[0]).Rss = Spatial.DatasetHeader.ProbeEmaxA * 2;
+			View.DatasetToDisplayChanged(Spatial);
+			Assert.Equal(Color.Red, Grid[2, 0].Style.ForeColor);
+			Assert.NotEqual(Color.Red, Grid[0, 0].Style.ForeColor);
+
+			// spectrum: 150 kV/m is above the 100 kV/m the values are checked against
+			CDatasetHeaderLFS Header = new CDatasetHeaderLFS { DatasetFineType = teNBM.LFS, Unit = teNBM.kVolt_Pr_Meter, FirstDisplayUnit = teNBM.kVolt_Pr_Meter,
+				ResultType = teNBM.Measured_rms, FrequResolution = 1.0, FirstValidBinOfSpectrum = 1 };
+			CDataset Spectrum = new CDataset(Header);
+			Spectrum.AddSubDataset(new CSubDatasetLFS { Spectrum = 50f });
+			Spectrum.AddSubDataset(new CSubDatasetLFS { Spectrum = 150f });
+			CValuesChartHelpers.AssignDatasetZoom100Percent(Spectrum);
+			CValuesChartHelpers.ResetTempValues(Header);
+			View.DatasetToDisplayChanged(Spectrum);
+			Assert.Equal(2, Grid.Rows.Count);
+			Assert.NotEqual(Color.Red, Grid[2, 0].Style.ForeColor);
+			Assert.Equal(Color.Red, Grid[2, 1].Style.ForeColor);
+		}
+
+		[Fact]
 		public void TimerDurationIsCorrectedToAMultipleOfTheInterval()
 		{
 			MeasParams Params = Show(new MeasParams());

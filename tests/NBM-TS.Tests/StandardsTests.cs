@@ -90,6 +90,60 @@ namespace NBM_TS.Tests
 				Directory.Delete(strDir, true);
 			}
 		}
+
+		[Fact]
+		public void SafetyStandardRefusedByTheMeterShowsTheErrorNotTheSuccess()
+		{
+			FieldInfo SafetyList = typeof(TaskViewStandardsBase).GetField("m_lSafetyStandards", BindingFlags.Static | BindingFlags.NonPublic);
+			using (new MainFormTests())
+			using (MainFormTests.DeviceStandIn Device = new MainFormTests.DeviceStandIn())
+			{
+				CApplicationSettings.SelectedCOMPort = CSharedObjects.AutoScanString;
+				CApplicationSettings.LastSuccessfulCOMPort = Device.PortName;
+				try
+				{
+					MainFormTests.RunProgram(delegate(MainForm Form)
+					{
+						TaskViewContainerBase Config = MainFormTests.Container(Form, "Configuration");
+						bool fFinished = false;
+						MainFormInitialCmdsFinishedDelegate Finished = delegate { fFinished = true; };
+						CSharedObjects.MainFormInitialCmdsFinished += Finished;
+						((Button)MainFormTests.ToolBarItem(Config, "buttonItemConnect")).PerformClick();
+						bool fConnected = MainFormTests.PumpUntil(() => fFinished, 20000);
+						CSharedObjects.MainFormInitialCmdsFinished -= Finished;
+						Assert.True(fConnected, "not connected");
+						DevComponents.DotNetBar.TabControl Tabs = Config.Controls.OfType<DevComponents.DotNetBar.TabControl>().Single();
+						Tabs.SelectedTab = Tabs.Tabs.Cast<DevComponents.DotNetBar.TabItem>().Single(t => t.Text == "Safety Standards");
+						// one standard more than the meter keeps (20)
+						var Stnds = (System.Collections.Generic.List<CStandardSRM>)SafetyList.GetValue(null);
+						while (Stnds.Count <= 20)
+							Stnds.Add(Stnds[0]);
+
+						string strMessage = null;
+						using (Timer Answer = new Timer { Interval = 100 })
+						{
+							Answer.Tick += delegate
+							{
+								foreach (OKBox Box in Application.OpenForms.OfType<OKBox>().Where(b => b.Visible).ToArray())
+								{
+									strMessage = Box.Controls.Find("labelText", true)[0].Text.Trim();
+									Box.DialogResult = DialogResult.OK;
+								}
+							};
+							Answer.Start();
+							((Button)MainFormTests.ToolBarItem(Config, "buttonItemSendToDevice")).PerformClick();
+							Assert.True(MainFormTests.PumpUntil(() => strMessage != null, 30000), "no message");
+						}
+						Assert.Equal(CDictionary.GetDictionaryEntry("SafetyStndsAddError"), strMessage);
+					});
+				}
+				finally
+				{
+					SafetyList.SetValue(null, null);
+				}
+			}
+		}
+
 			[Fact]
 		public void UserStandardLoadedAtStartAndSentArrivesInTheMeter()
 		{
