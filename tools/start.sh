@@ -5,7 +5,7 @@
 set -euo pipefail
 cd "$(dirname "$0")/.."
 exe=projects/NBM-TS/bin/Debug/net48/NBM-TS.exe
-if [ ! -f "$exe" ] || [ -n "$(find [0-9]*_* projects stubs -newer "$exe" \( -name '*.cs' -o -name '*.vb' -o -name '*.csproj' -o -name '*.vbproj' -o -name '*.resx' -o -name '*.ver' \) -print -quit)" ]; then
+if [ ! -f "$exe" ] || [ -n "$(find projects stubs -newer "$exe" \( -name '*.cs' -o -name '*.vb' -o -name '*.csproj' -o -name '*.vbproj' -o -name '*.resx' -o -name '*.ver' \) -print -quit)" ]; then
 	dotnet build projects/NBM-TS/NBM-TS.csproj
 fi
 sudo=""
