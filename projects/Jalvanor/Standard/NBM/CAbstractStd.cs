@@ -108,9 +108,9 @@ namespace Jalvanor.Standard.NBM
             {
                 m_lEFieldSegments.Add(new CStandardSegment(sg));
             }
-            foreach (CStandardSegment sggg in Standard.m_lHFieldSegments)
+            foreach (CStandardSegment sg in Standard.m_lHFieldSegments)
             {
-                m_lHFieldSegments.Add(new CStandardSegment(sggg));
+                m_lHFieldSegments.Add(new CStandardSegment(sg));
             }
         }
 
