@@ -363,7 +363,7 @@ namespace Jalvanor.NBM_TS
         }
 
 
-        //Issue 197: Adaptation description view according to article #1178 (TableState A for Dataset Type 75)
+        //Adaptation description view according to article #1178 (TableState A for Dataset Type 75)
         public static String[] FillArrayParamValuesForEHP(CDataset Dataset)
         {
             CDatasetHeader Header = Dataset.DatasetHeader;
@@ -489,7 +489,7 @@ namespace Jalvanor.NBM_TS
         }
 
 
-        //Issue 212: Adaptation description view in PPL
+        //Adaptation description view in PPL
         public static String[] FillArrayParamValuesForHP01(CDataset Dataset)
         {
             CDatasetHeader Header = Dataset.DatasetHeader;
