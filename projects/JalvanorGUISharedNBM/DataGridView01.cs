@@ -23,7 +23,7 @@ namespace Jalvanor.NBM_TS
         {
             if (e.RowIndex >= 0)
             {
-                if (Columns[e.ColumnIndex].Name == "ColumnIndexSel")
+                if (e.ColumnIndex >= 0 && Columns[e.ColumnIndex].Name == "ColumnIndexSel")
                 {
                     // Нажата кнопка выбор
                     if (SelectionCellMouseDown != null)

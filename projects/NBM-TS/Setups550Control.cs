@@ -796,11 +796,12 @@ namespace Jalvanor.NBM_TS
 			{
 				return;
 			}
+			CSetup550 setupFilled = m_CommSetup550;
 			m_CommSetup550.CopySetup(m_SetupBlockResp.Setup550);
 			NextStep01();
-			// NextStep02 runs as soon as the cursor equals the slot count after NextStep01
-			// returns.
-			if (m_nSetupIndex550 == m_aSetups550.Length)
+			// NextStep02 runs once no slot is left to fetch: the cursor equals the slot count and
+			// NextStep01 pointed m_CommSetup550 at no further slot.
+			if (m_nSetupIndex550 == m_aSetups550.Length && m_CommSetup550 == setupFilled)
 			{
 				NextStep02();
 			}

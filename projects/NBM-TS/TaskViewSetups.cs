@@ -276,13 +276,20 @@ namespace Jalvanor.NBM_TS
 
                     if (saveFileDialog.ShowDialog() == DialogResult.OK)
                     {
-                        if ( m_550Control.Visible )
+                        try
                         {
-                            m_550Control.Save(saveFileDialog.FileName);
+                            if ( m_550Control.Visible )
+                            {
+                                m_550Control.Save(saveFileDialog.FileName);
+                            }
+                            else
+                            {
+                                m_520Control.Save(saveFileDialog.FileName);
+                            }
                         }
-                        else
+                        catch (Exception e)
                         {
-                            m_520Control.Save(saveFileDialog.FileName);
+                            OKBox.ShowDialog(e.Message, CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.ERROR);
                         }
                     }
                 }

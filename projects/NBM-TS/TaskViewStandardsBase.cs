@@ -777,7 +777,16 @@ namespace Jalvanor.NBM_TS
 		{
 			if (this.SaveControlEnabled)
 			{
-				this.SaveStandards();
+				try
+				{
+					this.SaveStandards();
+				}
+				catch (Exception e)
+				{
+					// not saved: the standards stay marked as changed
+					OKBox.ShowDialog(e.Message, CDictionary.GetDictionaryEntry("MainFormTitle"), OKBox.teIcon.ERROR);
+					return;
+				}
 				this.SaveControlEnabled = false;
 				m_fStndsModified = false;
 			}

@@ -103,12 +103,9 @@ namespace Jalvanor.NBM_TS
             WizardOwner.TempValues.Remove(FileNameKey);
 			WizardOwner.TempValues.Add(FileNameKey, textBoxFile.Text);
 
-			// The state changes only when entry 10 is absent or not 2; otherwise this handler
-			// changes no state.
-			if (!WizardOwner.TempValues.ContainsKey(10) || ((int)WizardOwner.TempValues[10] != 2))
-			{
-				WizardOwner.ChangeState(new WSZipExportComplSel());
-			}
+			// Back to the choice between the marked datasets and the whole database, whichever
+			// was chosen; WSZipExportComplSel shows it again from entry 10.
+			WizardOwner.ChangeState(new WSZipExportComplSel());
 
 		}
 

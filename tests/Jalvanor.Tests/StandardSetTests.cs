@@ -70,7 +70,7 @@ namespace Jalvanor.Tests
 		}
 
 		[Fact]
-		public void UserStandardsAfterOneThatCannotBeWrittenAreSaved()
+		public void UserStandardsAfterOneThatCannotBeWrittenAreSavedAndTheFailureIsReported()
 		{
 			CStandard First = new CStandard(), Second = new CStandard();
 			First.StandardName = "USER A";
@@ -78,11 +78,13 @@ namespace Jalvanor.Tests
 			// a folder of the first standard's file name: its file cannot be created
 			Directory.CreateDirectory(Path.Combine(m_strPath, "USER A.nbs"));
 
-			CStandardSet.SaveUserStandards(m_strPath, new CStandard[] { First, Second });
+			Assert.Throws<UnauthorizedAccessException>(() => CStandardSet.SaveUserStandards(m_strPath, new CStandard[] { First, Second }));
 			CStandard[] Loaded = CStandardSet.LoadUserStandards(m_strPath);
 
 			Assert.NotNull(Loaded);
 			Assert.Equal("USER B", Assert.Single(Loaded).StandardName);
+			// a safety standards file that cannot be created is reported too
+			Assert.Throws<UnauthorizedAccessException>(() => CStandardSet.SaveSafetyStandards(m_strPath, new CStandard[] { First }, new byte[16]));
 		}
 
 		[Fact]

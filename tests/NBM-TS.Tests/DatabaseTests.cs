@@ -362,6 +362,13 @@ namespace NBM_TS.Tests
 				// as the main window's File > Export Database (zip) starts it
 				WithDialogs(delegate { Wizard.ShowWizard(CDictionary.GetDictionaryEntry("WizardZipExportTitle"), new WSZipExportComplSel(), new object[] { s_Tvc.SelectedDatasetIndices }); },
 					f => { Assert.True(Find<RadioButton>(f, "radioButtonWSZipExportDatasets").Checked); Click(f, "buttonWizardNext"); },
+					f =>
+					{
+						// Back returns to the choice, which keeps the marked datasets
+						Click(f, "buttonWizardBack");
+						Assert.True(Find<RadioButton>(f, "radioButtonWSZipExportDatasets").Checked);
+						Click(f, "buttonWizardNext");
+					},
 					f => { Find<TextBox>(f, "textBoxFile").Text = strZip; Click(f, "buttonWizardNext"); },
 					f => { Assert.True(Find<Label>(f, "labelWSZipExportFinished").Visible); Click(f, "buttonWizardNext"); });
 				Assert.True(File.Exists(strZip));

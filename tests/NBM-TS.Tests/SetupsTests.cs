@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using Xunit;
 using Jalvanor.Constants.NBM;
@@ -162,7 +163,10 @@ namespace NBM_TS.Tests
 		{
 			using (MainFormTests.DeviceStandIn Device = new MainFormTests.DeviceStandIn())
 			{
-				File.WriteAllText(Device.StatePath, File.ReadAllText(Device.StatePath).Replace("\"V2.3.0\"", "\"" + Firmware + "\""));
+				string strState = File.ReadAllText(Device.StatePath).Replace("\"V2.3.0\"", "\"" + Firmware + "\"");
+				// the last slot is assigned too
+				string strSlot2 = Regex.Match(strState, "\\{[^{}]*\"WLAN 2\\.4 GHz\"[^{}]*\\}").Value;
+				File.WriteAllText(Device.StatePath, strState.Replace("null\n ]", strSlot2.Replace("WLAN 2.4 GHz", "Mast") + "\n ]"));
 				CApplicationSettings.SelectedCOMPort = CSharedObjects.AutoScanString;
 				CApplicationSettings.LastSuccessfulCOMPort = Device.PortName;
 				MainFormTests.RunProgram(delegate(MainForm Form)
@@ -171,11 +175,30 @@ namespace NBM_TS.Tests
 					using (AnswerDialogs(View))
 					{
 						Setups550Control Control = Find<Setups550Control>(View);
-						Assert.True(MainFormTests.PumpUntil(() => Control.SetupsDisplayState == TaskViewSetups.teSetupsDisplayState.READ_OUT_SETUP, 20000), "not read");
+						int nEndedAfterRead = 0;
+						CommSequenceEndedDelegate Ended = delegate
+						{
+							if (Control.SetupsDisplayState == TaskViewSetups.teSetupsDisplayState.READ_OUT_SETUP)
+								nEndedAfterRead++;
+						};
+						CSharedObjects.CommSequenceEnded += Ended;
+						bool fRead = MainFormTests.PumpUntil(() => Control.SetupsDisplayState == TaskViewSetups.teSetupsDisplayState.READ_OUT_SETUP, 20000);
+						MainFormTests.PumpUntil(() => false, 1000);
+						CSharedObjects.CommSequenceEnded -= Ended;
+						Assert.True(fRead, "not read");
+						// the read ends once, after the last slot arrived
+						Assert.Equal(0, nEndedAfterRead);
 						Assert.Contains("Outdoor 1 min", Texts(Control));
+						Assert.Contains("Mast", Texts(Control));
 
 						m_strName = "Roof";
 						((DevComponents.DotNetBar.ButtonX)Control.Controls.Find("buttonSetupName1", true)[0]).PerformClick();
+						// a file that cannot be written is reported
+						Directory.CreateDirectory(Path.Combine(m_strFolder, "550_locked.nbc"));
+						m_strFile = Path.Combine(m_strFolder, "locked.nbc");
+						ClickToolBar(Form, "buttonItemSave");
+						Assert.Contains("550_locked.nbc", Assert.Single(m_lMessages));
+						m_lMessages.Clear();
 						m_strFile = Path.Combine(m_strFolder, "site.nbc");
 						ClickToolBar(Form, "buttonItemSave");
 						Version FWVersion;

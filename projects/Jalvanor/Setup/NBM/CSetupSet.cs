@@ -96,6 +96,7 @@ namespace Jalvanor.Setup.NBM
             {
                 System.Diagnostics.Trace.WriteLine("0074\t" + e.GetType().ToString());
                 System.Diagnostics.Trace.Flush();
+                throw;
             }
         }
 

@@ -109,6 +109,7 @@ namespace Jalvanor.Standard.NBM
 			{
 				Trace.WriteLine("0009\t" + e.GetType().ToString());
 				Trace.Flush();
+				throw;
 			}
 
 			if (bw == null) return;
@@ -220,7 +221,7 @@ namespace Jalvanor.Standard.NBM
 			{
 				Trace.WriteLine("0011");
 				Trace.Flush();
-				return;
+				throw;
 			}
 
 			try
@@ -234,7 +235,7 @@ namespace Jalvanor.Standard.NBM
 			{
 				Trace.WriteLine("0082\t" + e.GetType().ToString());
 				Trace.Flush();
-				return;
+				throw;
 			}
 
 			if (Standards == null)
@@ -245,6 +246,7 @@ namespace Jalvanor.Standard.NBM
 			}
 
 			BinaryWriter bw = null;
+			Exception eFailed = null;
 			
 			string fileName;
 			
@@ -261,6 +263,7 @@ namespace Jalvanor.Standard.NBM
 				{
 					Trace.WriteLine("0012\t" + e.GetType().ToString());
 					Trace.Flush();
+					eFailed = e;
 					continue;
 				}
 				
@@ -275,6 +278,9 @@ namespace Jalvanor.Standard.NBM
 				}
 			}
 
+			// the others are written; a file that could not be created is reported
+			if (eFailed != null)
+				throw eFailed;
 		}
 		/// <summary>
 		/// Загружает файлы предельных отношений, созданных пользователем из заданного каталога.
